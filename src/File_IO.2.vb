@@ -4,21 +4,24 @@ Imports System.Text.RegularExpressions
 Imports System.Globalization
 
 Partial Module File_IO
+    ' The trace headers and points that prepare_plotdata_string reads. frmConversion's
+    ' Copy_Trace_Header_From_Public and Copy_Trace_Data_From_Public fill them from the Pub_ arrays.
+    Friend Dummy(9) As Object
+    ' Sized for 10 traces of 550 points (indexes 0-9 and 0-549). Any index past that raises an
+    ' error and the result becomes "Error".
+    Friend traceFreq(9, 549) As Object
+    Friend traceMag(9, 549) As Object
+    Friend tracePhase(9, 549) As Object
+
     ''' <summary>
     ''' Builds the export text for every trace in one string. Errors in the copy steps before the
     ''' handler is set reach the caller. Errors after it make the whole result the literal "Error",
     ''' never partial text.
     ''' </summary>
-    Private Function prepare_plotdata_string() As String
+    Public Function prepare_plotdata_string() As String
         Dim idx As Short
         Dim i As Short, j As Short, k As Short
         Dim TempDateStr As String
-        Dim Dummy(9) As Object
-        ' Sized for 10 traces of 550 points (indexes 0-9 and 0-549). Any index past that raises an
-        ' error and the result becomes "Error".
-        Dim traceFreq(9, 549) As Object
-        Dim traceMag(9, 549) As Object
-        Dim tracePhase(9, 549) As Object
         Dim strMeasurementUnit As String
         Dim capturedate As Date
         Dim tempstr, strYAxisUnit As String

@@ -1,13 +1,5 @@
 Partial Module File_IO
 
-    ''' <summary>
-    ''' These values double as signal-standard codes in FromSignalStandard, so changing one also
-    ''' changes the code returned for that standard.
-    ''' </summary>
-    Public Const CL_Dist = 16, SWR_Dist = 17, Spec_Anal = 48
-    Public Const Power_Monitor = 65, Power_Meter = 64
-    Public Const CS_Mode = 57, Spectro_Mode = 87
-
     Public Function BaseFilename(ByVal s As String) As String
         ' Only a backslash counts as a separator; with none, InStrRev gives 0 and the whole string
         ' is kept.

@@ -6,8 +6,6 @@ Imports System.Globalization
 
 Partial Module File_IO
 
-    Public Const CL_Dist As Integer = 16, SWR_Dist As Integer = 17
-
     Private d As Short
 
     Sub OpenFile(ByRef Filename As String, ByRef FileTitle As String, ByRef SavePath As Boolean)

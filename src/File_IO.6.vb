@@ -3,7 +3,11 @@ Option Explicit On
 Imports VB = Microsoft.VisualBasic
 Partial Module File_IO
 
-    Public Const Power_Monitor As Integer = 65
+    ' Read_New_DAT_File's results, as Parse_DAT_String returns them: 1 on success, 2 for a version
+    ' below 2.0 (OpenFile then hands the file to Read_DAT_File) and 12 on error.
+    Public Const HDR_DAT_READ_SUCCESS As Short = 1
+    Public Const HDR_DAT_READ_CANCELLED As Short = 2
+    Public Const HDR_DAT_READ_ERR As Short = 12
 
     Public Function Read_New_DAT_File(ByRef Filename As String) As Short
 

@@ -13,7 +13,9 @@ Partial Module File_IO
    ''' The count is in milliseconds and, held as a signed Integer, turns negative after about 24.8
    ''' days of uptime.
    ''' </summary>
-   Public Declare Function GetTickCount Lib "KERNEL32" () As Integer
+   Public Function GetTickCount() As Integer
+      Return Environment.TickCount
+   End Function
 
     '********************************************************************************************************
     'All types of Modes  

@@ -32,6 +32,15 @@ Module modPlots
         Triangle = 3
         InvertedTriangle = 4
     End Enum
+    ' The unit codes that ConvertUnits takes.
+    Enum PowerUnits
+        dBm = 0
+        dBV = 1
+        dBmV = 2
+        dBuV = 3
+        V = 4
+        W = 5
+    End Enum
     Public ActiveTabPage As Integer = 0
     Public TableColor As Color = Color.White
 
