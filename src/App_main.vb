@@ -136,14 +136,16 @@ Public Out_str_gsm As String
         If Reset_Renamed = 1 Then GoTo Exit_Sub
 
         ' Allocates ten headers, indices 0 to 9. When Reset_Renamed is 1 this is skipped and the
-        ' existing array is kept, so only element 0 is reset below and elements 1 to 9 keep their
-        ' old values.
+        ' existing array is kept. Each of the ten headers is reset below, so that every trace of a
+        ' file has its limit segments and empty strings.
         ReDim Pub_SiteMaster_Header(9)
         Pub_SiteMaster_Header.Initialize()
 
 Exit_Sub:
 
-        With Pub_SiteMaster_Header(0)
+        Dim h As Short
+        For h = 0 To 9
+        With Pub_SiteMaster_Header(h)
             .Initialize()
             .SiteMasterSerialNum = 0
             .SiteMasterModel = ""
@@ -283,6 +285,7 @@ For i = 0 To 9
 Next i
 
   End With
+        Next h
 
     End Sub
 

@@ -45,6 +45,8 @@ Partial Module File_IO
         Dim Pvt_slot() As Single = New Single(400) {}
         Dim Pvt_frame() As Single = New Single(400) {}
         Dim pvt_spec() As Single = New Single(400) {}
+        ' Each point's text. Without this, C would be File_IO's own c, SInput's Integer line pointer.
+        Dim C As String
         ' Any runtime error sends control to L1, including a CInt or CSng conversion of a header
         ' value that is not numeric, so one bad field abandons the whole file.
         On Error GoTo L1

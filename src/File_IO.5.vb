@@ -56,7 +56,7 @@ Partial Friend Module File_IO
 		Dim status As String
 		Dim ThickLinesStatus As Short
 		Dim oldTitleFormat, oldStyleFile As Short
-		Dim xTrace(,), yTrace(,), zTrace(,) As Object
+		Dim xTrace(,), yTrace(,), zTrace(,) As Double
 		Dim FileTraceType As Short
 		
 		Dim tmp As String
@@ -471,6 +471,10 @@ Partial Friend Module File_IO
 		Loop 
 		
 		FileClose(FileNumber)
+		' The points are the traces' frequency (x), magnitude (y) and phase (z).
+		Pub_freq_array = xTrace
+		Pub_Mag_array = yTrace
+		Pub_Phase_array = zTrace
 		
 		' A unit starting with G means GHz (1e9 Hz per unit). Every other unit, including an empty
 		' one, is taken as MHz (1e6).

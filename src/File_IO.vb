@@ -361,7 +361,7 @@ es:
       Dim searchPos As Integer
 
       k = InStr(DefaultFile, Chr(0))
-      If k = 0 Then
+      If k <> 0 Then
          MultiTraceON = 1
          ptr1 = Len(DefaultFile) - k
          Filename = Right(DefaultFile, ptr1)
