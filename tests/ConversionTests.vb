@@ -63,6 +63,8 @@ Public Class ConversionTests
         Assert.True(File.Exists(IO.Path.Combine(folder, "g.spa")))
         Assert.False(File.Exists(IO.Path.Combine(folder, "notes.spa")))
         Assert.Equal("Converted: one.dat old.dat g.gsm" & vbCrLf & "Skipped: notes.dat", frmConversion.DefInstance.lblStatus.Text)
+        ' The Convert dialog starts in the folder last converted from.
+        Assert.Equal(folder & IO.Path.DirectorySeparatorChar, GetSetting("MeasConvertUtility", "Settings", "Last_Open_File_Dir$"))
     End Sub
 
     <Fact>
