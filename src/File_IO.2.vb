@@ -100,12 +100,11 @@ Partial Module File_IO
             ' A leading 0 or 1 is taken as a numeric month. Anything else is parsed as an
             ' abbreviated month name.
             If System.Text.RegularExpressions.Regex.IsMatch(TempDateStr, "^[0-1]") Then
-                ' "/" in the pattern and the month names follow the current culture, so the same
-                ' text can fail under another culture. hh accepts only 01-12, so an hour such as
-                ' 13 fails to parse.
-                capturedate = DateTime.ParseExact(TempDateStr, "MM/dd/yyyy hh:mm:ss", CultureInfo.CurrentCulture.DateTimeFormat)
+                ' The invariant culture keeps "/" and the month names the same on every machine,
+                ' and HH takes the hours 00 to 23 that the files hold.
+                capturedate = DateTime.ParseExact(TempDateStr, "MM/dd/yyyy HH:mm:ss", CultureInfo.InvariantCulture)
             Else
-                capturedate = DateTime.ParseExact(TempDateStr, "MMM/dd/yyyy hh:mm:ss", CultureInfo.CurrentCulture.DateTimeFormat)
+                capturedate = DateTime.ParseExact(TempDateStr, "MMM/dd/yyyy HH:mm:ss", CultureInfo.InvariantCulture)
             End If
 
             ' Identity fields come from trace k. DATE is yyyy-MM-dd, then "-xx-", then a 12-hour
@@ -113,67 +112,66 @@ Partial Module File_IO
             tempstr = tempstr & "<RENDALOR>" & Chr(13) & Chr(10) & "SN=" & Trim(Dummy(k).SiteMasterSerialNum) & Chr(13) & Chr(10) & "TYPE=DATA" & Chr(13) & Chr(10) & "DESCR=" & Trim(Dummy(k).SubTitle) & Chr(13) & Chr(10) & "DATE=" & Format(capturedate, "yyyy-MM-dd") & "-xx-" & Format(capturedate, "hh-mm-ss") & Chr(13) & Chr(10) & "BASE_VER=" & Trim(Dummy(k).FirmwareVersion) & Chr(13) & Chr(10) & "APP_NAME=SPA" & Chr(13) & Chr(10) & "APP_VER=" & Trim(Dummy(k).FirmwareVersion) & Chr(13) & Chr(10) & "APP_MODE=" & Chr(13) & Chr(10) & "CHECKSUM=0000000000" & Chr(13) & Chr(10) & Chr(13) & Chr(10) & Chr(13) & Chr(10)
 
             tempstr = tempstr & "# Begin SPA Setup" & Chr(13) & Chr(10) & "<APP_SETUP>" & Chr(13) & Chr(10)
-            ' All setup values come from header 0, so every trace repeats the first header's
-            ' setup. With start 100 and stop 200, CENTER_FREQ is 150.000000 and SPAN is
-            ' 100.000000.
-            tempstr = tempstr & "UNITS=" & Format(0, "0.000000") & Chr(13) & Chr(10) & "CENTER_FREQ=" & Format((Pub_SiteMaster_Header(0).StopFrequency + Pub_SiteMaster_Header(0).StartFrequency) / 2, "0.000000") & Chr(13) & Chr(10) & "SPAN=" & Format((Pub_SiteMaster_Header(0).StopFrequency - Pub_SiteMaster_Header(0).StartFrequency), "0.000000") & Chr(13) & Chr(10)
-            tempstr = tempstr & "RBW=" & Format(Pub_SiteMaster_Header(0).RBW, "0.000000") & Chr(13) & Chr(10) & "VBW=" & Format(Pub_SiteMaster_Header(0).VBW, "0.000000") & Chr(13) & Chr(10) & "START_FREQ=" & Format(Pub_SiteMaster_Header(0).StartFrequency, "0.000000") & Chr(13) & Chr(10)
-            tempstr = tempstr & "STOP_FREQ=" & Format(Pub_SiteMaster_Header(0).StopFrequency, "0.000000") & Chr(13) & Chr(10) & "REFERENCE_LEVEL=" & Format(Pub_SiteMaster_Header(0).scaleMax, "0.000000") & Chr(13) & Chr(10) & "REF_LEVEL_OFFSET=" & Format(Pub_SiteMaster_Header(0).ReferenceLevelOffset, "0.000000") & Chr(13) & Chr(10)
+            ' The setup and marker values come from trace k's own header. With start 100 and stop
+            ' 200, CENTER_FREQ is 150.000000 and SPAN is 100.000000.
+            tempstr = tempstr & "UNITS=" & Format(0, "0.000000") & Chr(13) & Chr(10) & "CENTER_FREQ=" & Format((Pub_SiteMaster_Header(k).StopFrequency + Pub_SiteMaster_Header(k).StartFrequency) / 2, "0.000000") & Chr(13) & Chr(10) & "SPAN=" & Format((Pub_SiteMaster_Header(k).StopFrequency - Pub_SiteMaster_Header(k).StartFrequency), "0.000000") & Chr(13) & Chr(10)
+            tempstr = tempstr & "RBW=" & Format(Pub_SiteMaster_Header(k).RBW, "0.000000") & Chr(13) & Chr(10) & "VBW=" & Format(Pub_SiteMaster_Header(k).VBW, "0.000000") & Chr(13) & Chr(10) & "START_FREQ=" & Format(Pub_SiteMaster_Header(k).StartFrequency, "0.000000") & Chr(13) & Chr(10)
+            tempstr = tempstr & "STOP_FREQ=" & Format(Pub_SiteMaster_Header(k).StopFrequency, "0.000000") & Chr(13) & Chr(10) & "REFERENCE_LEVEL=" & Format(Pub_SiteMaster_Header(k).scaleMax, "0.000000") & Chr(13) & Chr(10) & "REF_LEVEL_OFFSET=" & Format(Pub_SiteMaster_Header(k).ReferenceLevelOffset, "0.000000") & Chr(13) & Chr(10)
             ' Math.Round rounds halves to even. A scaleMin of -85 gives -8.5, which rounds to -8,
             ' so SCALE is 8.000000. A scaleMin of -95 gives SCALE 10.000000.
-            tempstr = tempstr & "SCALE=" & Format(Math.Abs(Math.Round(Pub_SiteMaster_Header(0).scaleMin / 10)), "0.000000") & Chr(13) & Chr(10) & "DETECTION=" & Format(Pub_SiteMaster_Header(0).SA_Detection_Algorithm, "0.000000") & Chr(13) & Chr(10) & "TRACE_AVERAGE=" & Format(Pub_SiteMaster_Header(0).AveValue, "0.000000") & Chr(13) & Chr(10)
-            tempstr = tempstr & "SCALE_TYPE=" & Format(Pub_SiteMaster_Header(0).ScaleType, "0.000000") & Chr(13) & Chr(10)
+            tempstr = tempstr & "SCALE=" & Format(Math.Abs(Math.Round(Pub_SiteMaster_Header(k).scaleMin / 10)), "0.000000") & Chr(13) & Chr(10) & "DETECTION=" & Format(Pub_SiteMaster_Header(k).SA_Detection_Algorithm, "0.000000") & Chr(13) & Chr(10) & "TRACE_AVERAGE=" & Format(Pub_SiteMaster_Header(k).AveValue, "0.000000") & Chr(13) & Chr(10)
+            tempstr = tempstr & "SCALE_TYPE=" & Format(Pub_SiteMaster_Header(k).ScaleType, "0.000000") & Chr(13) & Chr(10)
 
             ' An empty value is replaced with 0 so Format gets a number. The change is written
             ' into the shared header and stays after this call.
-            If Pub_SiteMaster_Header(0).ChannelPowervalue = "" Then
-                Pub_SiteMaster_Header(0).ChannelPowervalue = 0
+            If Pub_SiteMaster_Header(k).ChannelPowervalue = "" Then
+                Pub_SiteMaster_Header(k).ChannelPowervalue = 0
             End If
-            tempstr = tempstr & "LIMIT_TYPE=" & Format(Pub_SiteMaster_Header(0).limitType, "0.000000") & Chr(13) & Chr(10) & "LIMIT_STATE=" & Format(Pub_SiteMaster_Header(0).limitStatus, "0.000000") & Chr(13) & Chr(10) & "ANTENNA=" & Format(0, "0.000000") & Chr(13) & Chr(10)
+            tempstr = tempstr & "LIMIT_TYPE=" & Format(Pub_SiteMaster_Header(k).limitType, "0.000000") & Chr(13) & Chr(10) & "LIMIT_STATE=" & Format(Pub_SiteMaster_Header(k).limitStatus, "0.000000") & Chr(13) & Chr(10) & "ANTENNA=" & Format(0, "0.000000") & Chr(13) & Chr(10)
             ' Attenuation is scaled by 1000, so 10 is written as 10000.000000.
-            tempstr = tempstr & "INPUT_ATTEN=" & Format(Pub_SiteMaster_Header(0).Attenuation * 1000, "0.000000") & Chr(13) & Chr(10) & "OCC_BW_METHOD=" & Format(Pub_SiteMaster_Header(0).OCC_BW_Method, "0.000000") & Chr(13) & Chr(10) & "OCC_BW_PERCENT=" & Format(Pub_SiteMaster_Header(0).OCC_BW_Percent, "0.000000") & Chr(13) & Chr(10)
-            tempstr = tempstr & "OCC_BW_DBC=" & Format(Pub_SiteMaster_Header(0).OCC_BW_dBc, "0.000000") & Chr(13) & Chr(10) & "OCC_BW_VALUE=" & Format(Pub_SiteMaster_Header(0).OCC_Status, "0.000000") & Chr(13) & Chr(10) & "CH_PWR_WIDTH=" & Format(Pub_SiteMaster_Header(0).ChannelPowerDensity, "0.000000") & Chr(13) & Chr(10)
-            tempstr = tempstr & "CH_PWR_SPACING=" & Format(Pub_SiteMaster_Header(0).ChannelSpacing, "0.000000") & Chr(13) & Chr(10) & "CH_PWR_VALUE=" & Format(Pub_SiteMaster_Header(0).ChannelPowervalue, "0.000000") & Chr(13) & Chr(10)
+            tempstr = tempstr & "INPUT_ATTEN=" & Format(Pub_SiteMaster_Header(k).Attenuation * 1000, "0.000000") & Chr(13) & Chr(10) & "OCC_BW_METHOD=" & Format(Pub_SiteMaster_Header(k).OCC_BW_Method, "0.000000") & Chr(13) & Chr(10) & "OCC_BW_PERCENT=" & Format(Pub_SiteMaster_Header(k).OCC_BW_Percent, "0.000000") & Chr(13) & Chr(10)
+            tempstr = tempstr & "OCC_BW_DBC=" & Format(Pub_SiteMaster_Header(k).OCC_BW_dBc, "0.000000") & Chr(13) & Chr(10) & "OCC_BW_VALUE=" & Format(Pub_SiteMaster_Header(k).OCC_Status, "0.000000") & Chr(13) & Chr(10) & "CH_PWR_WIDTH=" & Format(Pub_SiteMaster_Header(k).ChannelPowerDensity, "0.000000") & Chr(13) & Chr(10)
+            tempstr = tempstr & "CH_PWR_SPACING=" & Format(Pub_SiteMaster_Header(k).ChannelSpacing, "0.000000") & Chr(13) & Chr(10) & "CH_PWR_VALUE=" & Format(Pub_SiteMaster_Header(k).ChannelPowervalue, "0.000000") & Chr(13) & Chr(10)
 
-            tempstr = tempstr & "CH_PWR_DENSITY=" & Format(Pub_SiteMaster_Header(0).CpDvalue, "0.000000") & Chr(13) & Chr(10) & "ACPR_MAIN_CH_BW=" & Format(Pub_SiteMaster_Header(0).MainChannelBW, "0.000000") & Chr(13) & Chr(10) & "ACPR_ADJC_CH_BW=" & Format(Pub_SiteMaster_Header(0).AdjacentChannelBW, "0.000000") & Chr(13) & Chr(10)
-            tempstr = tempstr & "ACPR_CHANNEL_SPACING=" & Format(Pub_SiteMaster_Header(0).ChannelSpacing, "0.000000") & Chr(13) & Chr(10) & "ACPR_MAIN_CH_PWR=" & Format(Pub_SiteMaster_Header(0).AdjacentChannelBW, "0.000000") & Chr(13) & Chr(10) & "ACPR_UPPER_CH_PWR=" & Format(Pub_SiteMaster_Header(0).UpperChannelPWR, "0.000000") & Chr(13) & Chr(10)
-            tempstr = tempstr & "ACPR_LOWER_CH_PWR=" & Format(Pub_SiteMaster_Header(0).LowerChannelPWR, "0.000000") & Chr(13) & Chr(10) & "TRACE_SELECTED=" & Format(Pub_SiteMaster_Header(0).numTraces, "0.000000") & Chr(13) & Chr(10) & "TRACE_MODE=" & Format(Pub_SiteMaster_Header(0).Measurement_Mode, "0.000000") & Chr(13) & Chr(10)
+            tempstr = tempstr & "CH_PWR_DENSITY=" & Format(Pub_SiteMaster_Header(k).CpDvalue, "0.000000") & Chr(13) & Chr(10) & "ACPR_MAIN_CH_BW=" & Format(Pub_SiteMaster_Header(k).MainChannelBW, "0.000000") & Chr(13) & Chr(10) & "ACPR_ADJC_CH_BW=" & Format(Pub_SiteMaster_Header(k).AdjacentChannelBW, "0.000000") & Chr(13) & Chr(10)
+            tempstr = tempstr & "ACPR_CHANNEL_SPACING=" & Format(Pub_SiteMaster_Header(k).ChannelSpacing, "0.000000") & Chr(13) & Chr(10) & "ACPR_MAIN_CH_PWR=" & Format(Pub_SiteMaster_Header(k).MainChannelPWR, "0.000000") & Chr(13) & Chr(10) & "ACPR_UPPER_CH_PWR=" & Format(Pub_SiteMaster_Header(k).UpperChannelPWR, "0.000000") & Chr(13) & Chr(10)
+            tempstr = tempstr & "ACPR_LOWER_CH_PWR=" & Format(Pub_SiteMaster_Header(k).LowerChannelPWR, "0.000000") & Chr(13) & Chr(10) & "TRACE_SELECTED=" & Format(Pub_SiteMaster_Header(k).numTraces, "0.000000") & Chr(13) & Chr(10) & "TRACE_MODE=" & Format(Pub_SiteMaster_Header(k).Measurement_Mode, "0.000000") & Chr(13) & Chr(10)
 
             ' Same empty-to-0 substitution, also kept in the shared header.
-            If Pub_SiteMaster_Header(0).CtoICarTraceSignalType = "" Then
-                Pub_SiteMaster_Header(0).CtoICarTraceSignalType = 0
+            If Pub_SiteMaster_Header(k).CtoICarTraceSignalType = "" Then
+                Pub_SiteMaster_Header(k).CtoICarTraceSignalType = 0
             End If
-            tempstr = tempstr & "CI_C_TYPE=" & Format(Pub_SiteMaster_Header(0).CtoICarTraceSignalType, "0.000000") & Chr(13) & Chr(10) & "CI_C_VALUE=" & Format(Pub_SiteMaster_Header(0).CtoICvalue, "0.000000") & Chr(13) & Chr(10) & "CI_I_BB_VALUE=" & Format(Pub_SiteMaster_Header(0).CtoIBroadband, "0.000000") & Chr(13) & Chr(10) & "UI_DATA_POINTS=" & Format(Pub_SiteMaster_Header(0).dataPoints, "0.000000") & Chr(13) & Chr(10)
-            tempstr = tempstr & "CI_I_NB_VALUE=" & Format(Pub_SiteMaster_Header(0).CtoINBFHSS, "0.000000") & Chr(13) & Chr(10) & "LIMIT_VALUE=" & Format(Pub_SiteMaster_Header(0).limitValue, "0.000000") & Chr(13) & Chr(10) & "IMPEDANCE=" & Format(Pub_SiteMaster_Header(0).Impedance, "0.000000") & Chr(13) & Chr(10)
-            tempstr = tempstr & "TRACE_COUNT=" & Format(Pub_SiteMaster_Header(0).numTraces, "0.000000") & Chr(13) & Chr(10) & "TRIGGER_TYPE=" & Format(Pub_SiteMaster_Header(0).TriggerType, "0.000000") & Chr(13) & Chr(10) & "VIDEO_TRIGGER_LEVEL=" & Format(Pub_SiteMaster_Header(0).VideoTriggerLevel, "0.000000") & Chr(13) & Chr(10)
-            tempstr = tempstr & "TRIGGER_POSITION=" & Format(Pub_SiteMaster_Header(0).TriggerPosition, "0.000000") & Chr(13) & Chr(10) & "CAL_STATUS=" & Format(Pub_SiteMaster_Header(0).calStatusFlag, "0.000000") & Chr(13) & Chr(10)
+            tempstr = tempstr & "CI_C_TYPE=" & Format(Pub_SiteMaster_Header(k).CtoICarTraceSignalType, "0.000000") & Chr(13) & Chr(10) & "CI_C_VALUE=" & Format(Pub_SiteMaster_Header(k).CtoICvalue, "0.000000") & Chr(13) & Chr(10) & "CI_I_BB_VALUE=" & Format(Pub_SiteMaster_Header(k).CtoIBroadband, "0.000000") & Chr(13) & Chr(10) & "UI_DATA_POINTS=" & Format(Pub_SiteMaster_Header(k).dataPoints, "0.000000") & Chr(13) & Chr(10)
+            tempstr = tempstr & "CI_I_NB_VALUE=" & Format(Pub_SiteMaster_Header(k).CtoINBFHSS, "0.000000") & Chr(13) & Chr(10) & "LIMIT_VALUE=" & Format(Pub_SiteMaster_Header(k).limitValue, "0.000000") & Chr(13) & Chr(10) & "IMPEDANCE=" & Format(Pub_SiteMaster_Header(k).Impedance, "0.000000") & Chr(13) & Chr(10)
+            tempstr = tempstr & "TRACE_COUNT=" & Format(Pub_SiteMaster_Header(k).numTraces, "0.000000") & Chr(13) & Chr(10) & "TRIGGER_TYPE=" & Format(Pub_SiteMaster_Header(k).TriggerType, "0.000000") & Chr(13) & Chr(10) & "VIDEO_TRIGGER_LEVEL=" & Format(Pub_SiteMaster_Header(k).VideoTriggerLevel, "0.000000") & Chr(13) & Chr(10)
+            tempstr = tempstr & "TRIGGER_POSITION=" & Format(Pub_SiteMaster_Header(k).TriggerPosition, "0.000000") & Chr(13) & Chr(10) & "CAL_STATUS=" & Format(Pub_SiteMaster_Header(k).calStatusFlag, "0.000000") & Chr(13) & Chr(10)
 
-            tempstr = tempstr & "GPS_LATITUDE=" & Format(Pub_SiteMaster_Header(0).GPSLatitude, "0.000000") & Chr(13) & Chr(10) & "GPS_LONGITUDE=" & Format(Pub_SiteMaster_Header(0).GPSLongitude, "0.000000") & Chr(13) & Chr(10) & "GPS_ALTITUDE=" & Format(Pub_SiteMaster_Header(0).GPSAltitude, "0.000000") & Chr(13) & Chr(10)
-            tempstr = tempstr & "GPS_LONGITUDE_MIN=" & Format(Pub_SiteMaster_Header(0).GPSLongitudeMin, "0.000000") & Chr(13) & Chr(10) & "GPS_LATITUDE_MIN=" & Format(Pub_SiteMaster_Header(0).GPSLatitudeMin, "0.000000") & Chr(13) & Chr(10)
+            tempstr = tempstr & "GPS_LATITUDE=" & Format(Pub_SiteMaster_Header(k).GPSLatitude, "0.000000") & Chr(13) & Chr(10) & "GPS_LONGITUDE=" & Format(Pub_SiteMaster_Header(k).GPSLongitude, "0.000000") & Chr(13) & Chr(10) & "GPS_ALTITUDE=" & Format(Pub_SiteMaster_Header(k).GPSAltitude, "0.000000") & Chr(13) & Chr(10)
+            tempstr = tempstr & "GPS_LONGITUDE_MIN=" & Format(Pub_SiteMaster_Header(k).GPSLongitudeMin, "0.000000") & Chr(13) & Chr(10) & "GPS_LATITUDE_MIN=" & Format(Pub_SiteMaster_Header(k).GPSLatitudeMin, "0.000000") & Chr(13) & Chr(10)
 
-            tempstr = tempstr & "MIN_RSSI=" & Format(Pub_SiteMaster_Header(0).MinRSSI, "0.000000") & Chr(13) & Chr(10) & "MAX_RSSI=" & Format(Pub_SiteMaster_Header(0).MaxRSSI, "0.000000") & Chr(13) & Chr(10) & "MEASURE_DURATION=" & Format(Pub_SiteMaster_Header(0).MeasDuration, "0.000000") & Chr(13) & Chr(10)
-            tempstr = tempstr & "SIGNAL_STD_UP_OR_DOWN=" & Format(Pub_SiteMaster_Header(0).UPorDownLinkSignalStd, "0.000000") & Chr(13) & Chr(10) & "SWEEP_POINT_INTERVAL=" & Format(Pub_SiteMaster_Header(0).SweepPointInterval, "0.000000") & Chr(13) & Chr(10)
+            tempstr = tempstr & "MIN_RSSI=" & Format(Pub_SiteMaster_Header(k).MinRSSI, "0.000000") & Chr(13) & Chr(10) & "MAX_RSSI=" & Format(Pub_SiteMaster_Header(k).MaxRSSI, "0.000000") & Chr(13) & Chr(10) & "MEASURE_DURATION=" & Format(Pub_SiteMaster_Header(k).MeasDuration, "0.000000") & Chr(13) & Chr(10)
+            tempstr = tempstr & "SIGNAL_STD_UP_OR_DOWN=" & Format(Pub_SiteMaster_Header(k).UPorDownLinkSignalStd, "0.000000") & Chr(13) & Chr(10) & "SWEEP_POINT_INTERVAL=" & Format(Pub_SiteMaster_Header(k).SweepPointInterval, "0.000000") & Chr(13) & Chr(10)
 
-            tempstr = tempstr & "START_GPS_LATITUDE=" & Format(Pub_SiteMaster_Header(0).StartGPSLatitude, "0.000000") & Chr(13) & Chr(10) & "START_GPS_LONGITUDE=" & Format(Pub_SiteMaster_Header(0).StartGPSLongitude, "0.000000") & Chr(13) & Chr(10) & "START_GPS_ALTITUDE=" & Format(Pub_SiteMaster_Header(0).StartGPSAltitude, "0.000000") & Chr(13) & Chr(10)
-            tempstr = tempstr & "SIGNAL_STD_UP_OR_DOWN=" & Format(Pub_SiteMaster_Header(0).UPorDownLinkSignalStd, "0.000000") & Chr(13) & Chr(10) & Chr(13) & Chr(10)
+            tempstr = tempstr & "START_GPS_LATITUDE=" & Format(Pub_SiteMaster_Header(k).StartGPSLatitude, "0.000000") & Chr(13) & Chr(10) & "START_GPS_LONGITUDE=" & Format(Pub_SiteMaster_Header(k).StartGPSLongitude, "0.000000") & Chr(13) & Chr(10) & "START_GPS_ALTITUDE=" & Format(Pub_SiteMaster_Header(k).StartGPSAltitude, "0.000000") & Chr(13) & Chr(10)
+            tempstr = tempstr & "SIGNAL_STD_UP_OR_DOWN=" & Format(Pub_SiteMaster_Header(k).UPorDownLinkSignalStd, "0.000000") & Chr(13) & Chr(10) & Chr(13) & Chr(10)
 
             tempstr = tempstr & "# Begin SPA Marker Data" & Chr(13) & Chr(10) & "<APP_CONFIG>" & Chr(13) & Chr(10)
             ' The trimmed marker point is converted to an index into trace k. It must be a whole
             ' number from 0 to 549, or the result becomes "Error". The "###" pattern drops the
             ' leading zero, so 0.5 prints as .500000.
-            tempstr = tempstr & "MKR_REF_FREQN0=" & Format(traceFreq(k, Trim(Pub_SiteMaster_Header(0).marker1ArrayPoint)), "###.000000") & Chr(13) & Chr(10) & "MKR_REF_POINT0=" & Trim(Pub_SiteMaster_Header(0).marker1ArrayPoint) & Chr(13) & Chr(10) & "MKR_REF_MAGNT0=" & Format(0, "0.000000") & Chr(13) & Chr(10) & "MKR_REF_PRCNT0=0" & Chr(13) & Chr(10) & "MKR_REF_FLAGS0=0" & Chr(13) & Chr(10) & "MKR_DLT_FREQN0=" & Format(traceFreq(k, Trim(Pub_SiteMaster_Header(0).marker1ArrayPoint)), "###.000000") & Chr(13) & Chr(10)
-            tempstr = tempstr & "MKR_DLT_POINT0=" & Trim(Pub_SiteMaster_Header(0).marker1ArrayPoint) & Chr(13) & Chr(10) & "MKR_DLT_MAGNT0=" & Format(0, "0.000000") & Chr(13) & Chr(10) & "MKR_DLT_PRCNT0=0" & Chr(13) & Chr(10) & "MKR_DLT_FLAGS0=0" & Chr(13) & Chr(10) & "MKR_REF_FREQN1=" & Format(traceFreq(k, Trim(Pub_SiteMaster_Header(0).marker2ArrayPoint)), "###.000000") & Chr(13) & Chr(10)
-            tempstr = tempstr & "MKR_REF_POINT1=" & Trim(Pub_SiteMaster_Header(0).marker2ArrayPoint) & Chr(13) & Chr(10) & "MKR_REF_MAGNT1=" & Format(0, "0.000000") & Chr(13) & Chr(10) & "MKR_REF_PRCNT1=0" & Chr(13) & Chr(10) & "MKR_REF_FLAGS1=0" & Chr(13) & Chr(10) & "MKR_DLT_FREQN1=" & Format(traceFreq(k, Trim(Pub_SiteMaster_Header(0).marker2ArrayPoint)), "###.000000") & Chr(13) & Chr(10)
-            tempstr = tempstr & "MKR_DLT_POINT1=" & Trim(Pub_SiteMaster_Header(0).marker2ArrayPoint) & Chr(13) & Chr(10) & "MKR_DLT_MAGNT1=" & Format(0, "0.000000") & Chr(13) & Chr(10) & "MKR_DLT_PRCNT1=0 " & Chr(13) & Chr(10) & "MKR_DLT_FLAGS1=0" & Chr(13) & Chr(10) & "MKR_REF_FREQN2=" & Format(traceFreq(k, Trim(Pub_SiteMaster_Header(0).marker3ArrayPoint)), "###.000000") & Chr(13) & Chr(10)
-            tempstr = tempstr & "MKR_REF_POINT2=" & Trim(Pub_SiteMaster_Header(0).marker3ArrayPoint) & Chr(13) & Chr(10) & "MKR_REF_MAGNT2=" & Format(0, "0.000000") & Chr(13) & Chr(10) & "MKR_REF_PRCNT2=0" & Chr(13) & Chr(10) & "MKR_REF_FLAGS2=0" & Chr(13) & Chr(10)
-            tempstr = tempstr & "MKR_DLT_FREQN2=" & Format(traceFreq(k, Trim(Pub_SiteMaster_Header(0).marker3ArrayPoint)), "###.000000") & Chr(13) & Chr(10) & "MKR_DLT_POINT2=" & Trim(Pub_SiteMaster_Header(0).marker3ArrayPoint) & Chr(13) & Chr(10) & "MKR_DLT_MAGNT2=" & Format(0, "0.000000") & Chr(13) & Chr(10) & "MKR_DLT_PRCNT2=0" & Chr(13) & Chr(10) & "MKR_DLT_FLAGS2=0" & Chr(13) & Chr(10)
-            tempstr = tempstr & "MKR_REF_FREQN3=" & Format(traceFreq(k, Trim(Pub_SiteMaster_Header(0).marker4ArrayPoint)), "###.000000") & Chr(13) & Chr(10) & "MKR_REF_POINT3=" & Trim(Pub_SiteMaster_Header(0).marker4ArrayPoint) & Chr(13) & Chr(10) & "MKR_REF_MAGNT3=" & Format(0, "0.000000") & Chr(13) & Chr(10) & "MKR_REF_PRCNT3=0" & Chr(13) & Chr(10)
-            tempstr = tempstr & "MKR_REF_FLAGS3=0" & Chr(13) & Chr(10) & "MKR_DLT_FREQN3=" & Format(traceFreq(k, Trim(Pub_SiteMaster_Header(0).marker4ArrayPoint)), "###.000000") & Chr(13) & Chr(10) & "MKR_DLT_POINT3=" & Trim(Pub_SiteMaster_Header(0).marker4ArrayPoint) & Chr(13) & Chr(10) & "MKR_DLT_MAGNT3=" & Format(0, "0.000000") & Chr(13) & Chr(10)
-            tempstr = tempstr & "MKR_DLT_PRCNT3=0" & Chr(13) & Chr(10) & "MKR_DLT_FLAGS3=0" & Chr(13) & Chr(10) & "MKR_REF_FREQN4=" & Format(traceFreq(k, Trim(Pub_SiteMaster_Header(0).marker5ArrayPoint)), "###.000000") & Chr(13) & Chr(10) & "MKR_REF_POINT4=" & Trim(Pub_SiteMaster_Header(0).marker5ArrayPoint) & Chr(13) & Chr(10)
-            tempstr = tempstr & "MKR_REF_MAGNT4=" & Format(0, "0.000000") & Chr(13) & Chr(10) & "MKR_REF_PRCNT4=0" & Chr(13) & Chr(10) & "MKR_REF_FLAGS4=0" & Chr(13) & Chr(10) & "MKR_DLT_FREQN4=" & Format(traceFreq(k, Trim(Pub_SiteMaster_Header(0).marker5ArrayPoint)), "###.000000") & Chr(13) & Chr(10) & "MKR_DLT_POINT4=" & Trim(Pub_SiteMaster_Header(0).marker5ArrayPoint) & Chr(13) & Chr(10)
-            tempstr = tempstr & "MKR_DLT_MAGNT4=" & Format(0, "0.000000") & Chr(13) & Chr(10) & "MKR_DLT_PRCNT4=0" & Chr(13) & Chr(10) & "MKR_DLT_FLAGS4=0" & Chr(13) & Chr(10) & "MKR_REF_FREQN5=" & Format(traceFreq(k, Trim(Pub_SiteMaster_Header(0).marker6ArrayPoint)), "###.000000") & Chr(13) & Chr(10) & "MKR_REF_POINT5=" & Trim(Pub_SiteMaster_Header(0).marker6ArrayPoint) & Chr(13) & Chr(10)
-            tempstr = tempstr & "MKR_REF_MAGNT5=" & Format(0, "0.000000") & Chr(13) & Chr(10) & "MKR_REF_PRCNT5=0" & Chr(13) & Chr(10) & "MKR_REF_FLAGS5=0" & Chr(13) & Chr(10) & "MKR_DLT_FREQN5=" & Format(traceFreq(k, Trim(Pub_SiteMaster_Header(0).marker6ArrayPoint)), "###.000000") & Chr(13) & Chr(10)
-            tempstr = tempstr & "MKR_DLT_POINT5=" & Trim(Pub_SiteMaster_Header(0).marker6ArrayPoint) & Chr(13) & Chr(10) & "MKR_DLT_MAGNT5=" & Format(0, "0.000000") & Chr(13) & Chr(10) & "MKR_DLT_PRCNT5=0" & Chr(13) & Chr(10) & "MKR_DLT_FLAGS5=0" & Chr(13) & Chr(10) & Chr(13) & Chr(10)
+            tempstr = tempstr & "MKR_REF_FREQN0=" & Format(traceFreq(k, Trim(Pub_SiteMaster_Header(k).marker1ArrayPoint)), "###.000000") & Chr(13) & Chr(10) & "MKR_REF_POINT0=" & Trim(Pub_SiteMaster_Header(k).marker1ArrayPoint) & Chr(13) & Chr(10) & "MKR_REF_MAGNT0=" & Format(0, "0.000000") & Chr(13) & Chr(10) & "MKR_REF_PRCNT0=0" & Chr(13) & Chr(10) & "MKR_REF_FLAGS0=0" & Chr(13) & Chr(10) & "MKR_DLT_FREQN0=" & Format(traceFreq(k, Trim(Pub_SiteMaster_Header(k).marker1ArrayPoint)), "###.000000") & Chr(13) & Chr(10)
+            tempstr = tempstr & "MKR_DLT_POINT0=" & Trim(Pub_SiteMaster_Header(k).marker1ArrayPoint) & Chr(13) & Chr(10) & "MKR_DLT_MAGNT0=" & Format(0, "0.000000") & Chr(13) & Chr(10) & "MKR_DLT_PRCNT0=0" & Chr(13) & Chr(10) & "MKR_DLT_FLAGS0=0" & Chr(13) & Chr(10) & "MKR_REF_FREQN1=" & Format(traceFreq(k, Trim(Pub_SiteMaster_Header(k).marker2ArrayPoint)), "###.000000") & Chr(13) & Chr(10)
+            tempstr = tempstr & "MKR_REF_POINT1=" & Trim(Pub_SiteMaster_Header(k).marker2ArrayPoint) & Chr(13) & Chr(10) & "MKR_REF_MAGNT1=" & Format(0, "0.000000") & Chr(13) & Chr(10) & "MKR_REF_PRCNT1=0" & Chr(13) & Chr(10) & "MKR_REF_FLAGS1=0" & Chr(13) & Chr(10) & "MKR_DLT_FREQN1=" & Format(traceFreq(k, Trim(Pub_SiteMaster_Header(k).marker2ArrayPoint)), "###.000000") & Chr(13) & Chr(10)
+            tempstr = tempstr & "MKR_DLT_POINT1=" & Trim(Pub_SiteMaster_Header(k).marker2ArrayPoint) & Chr(13) & Chr(10) & "MKR_DLT_MAGNT1=" & Format(0, "0.000000") & Chr(13) & Chr(10) & "MKR_DLT_PRCNT1=0 " & Chr(13) & Chr(10) & "MKR_DLT_FLAGS1=0" & Chr(13) & Chr(10) & "MKR_REF_FREQN2=" & Format(traceFreq(k, Trim(Pub_SiteMaster_Header(k).marker3ArrayPoint)), "###.000000") & Chr(13) & Chr(10)
+            tempstr = tempstr & "MKR_REF_POINT2=" & Trim(Pub_SiteMaster_Header(k).marker3ArrayPoint) & Chr(13) & Chr(10) & "MKR_REF_MAGNT2=" & Format(0, "0.000000") & Chr(13) & Chr(10) & "MKR_REF_PRCNT2=0" & Chr(13) & Chr(10) & "MKR_REF_FLAGS2=0" & Chr(13) & Chr(10)
+            tempstr = tempstr & "MKR_DLT_FREQN2=" & Format(traceFreq(k, Trim(Pub_SiteMaster_Header(k).marker3ArrayPoint)), "###.000000") & Chr(13) & Chr(10) & "MKR_DLT_POINT2=" & Trim(Pub_SiteMaster_Header(k).marker3ArrayPoint) & Chr(13) & Chr(10) & "MKR_DLT_MAGNT2=" & Format(0, "0.000000") & Chr(13) & Chr(10) & "MKR_DLT_PRCNT2=0" & Chr(13) & Chr(10) & "MKR_DLT_FLAGS2=0" & Chr(13) & Chr(10)
+            tempstr = tempstr & "MKR_REF_FREQN3=" & Format(traceFreq(k, Trim(Pub_SiteMaster_Header(k).marker4ArrayPoint)), "###.000000") & Chr(13) & Chr(10) & "MKR_REF_POINT3=" & Trim(Pub_SiteMaster_Header(k).marker4ArrayPoint) & Chr(13) & Chr(10) & "MKR_REF_MAGNT3=" & Format(0, "0.000000") & Chr(13) & Chr(10) & "MKR_REF_PRCNT3=0" & Chr(13) & Chr(10)
+            tempstr = tempstr & "MKR_REF_FLAGS3=0" & Chr(13) & Chr(10) & "MKR_DLT_FREQN3=" & Format(traceFreq(k, Trim(Pub_SiteMaster_Header(k).marker4ArrayPoint)), "###.000000") & Chr(13) & Chr(10) & "MKR_DLT_POINT3=" & Trim(Pub_SiteMaster_Header(k).marker4ArrayPoint) & Chr(13) & Chr(10) & "MKR_DLT_MAGNT3=" & Format(0, "0.000000") & Chr(13) & Chr(10)
+            tempstr = tempstr & "MKR_DLT_PRCNT3=0" & Chr(13) & Chr(10) & "MKR_DLT_FLAGS3=0" & Chr(13) & Chr(10) & "MKR_REF_FREQN4=" & Format(traceFreq(k, Trim(Pub_SiteMaster_Header(k).marker5ArrayPoint)), "###.000000") & Chr(13) & Chr(10) & "MKR_REF_POINT4=" & Trim(Pub_SiteMaster_Header(k).marker5ArrayPoint) & Chr(13) & Chr(10)
+            tempstr = tempstr & "MKR_REF_MAGNT4=" & Format(0, "0.000000") & Chr(13) & Chr(10) & "MKR_REF_PRCNT4=0" & Chr(13) & Chr(10) & "MKR_REF_FLAGS4=0" & Chr(13) & Chr(10) & "MKR_DLT_FREQN4=" & Format(traceFreq(k, Trim(Pub_SiteMaster_Header(k).marker5ArrayPoint)), "###.000000") & Chr(13) & Chr(10) & "MKR_DLT_POINT4=" & Trim(Pub_SiteMaster_Header(k).marker5ArrayPoint) & Chr(13) & Chr(10)
+            tempstr = tempstr & "MKR_DLT_MAGNT4=" & Format(0, "0.000000") & Chr(13) & Chr(10) & "MKR_DLT_PRCNT4=0" & Chr(13) & Chr(10) & "MKR_DLT_FLAGS4=0" & Chr(13) & Chr(10) & "MKR_REF_FREQN5=" & Format(traceFreq(k, Trim(Pub_SiteMaster_Header(k).marker6ArrayPoint)), "###.000000") & Chr(13) & Chr(10) & "MKR_REF_POINT5=" & Trim(Pub_SiteMaster_Header(k).marker6ArrayPoint) & Chr(13) & Chr(10)
+            tempstr = tempstr & "MKR_REF_MAGNT5=" & Format(0, "0.000000") & Chr(13) & Chr(10) & "MKR_REF_PRCNT5=0" & Chr(13) & Chr(10) & "MKR_REF_FLAGS5=0" & Chr(13) & Chr(10) & "MKR_DLT_FREQN5=" & Format(traceFreq(k, Trim(Pub_SiteMaster_Header(k).marker6ArrayPoint)), "###.000000") & Chr(13) & Chr(10)
+            tempstr = tempstr & "MKR_DLT_POINT5=" & Trim(Pub_SiteMaster_Header(k).marker6ArrayPoint) & Chr(13) & Chr(10) & "MKR_DLT_MAGNT5=" & Format(0, "0.000000") & Chr(13) & Chr(10) & "MKR_DLT_PRCNT5=0" & Chr(13) & Chr(10) & "MKR_DLT_FLAGS5=0" & Chr(13) & Chr(10) & Chr(13) & Chr(10)
 
             ' The limit sections are fixed placeholders with zero points, whatever the header
             ' holds.
@@ -195,8 +193,7 @@ Partial Module File_IO
                     End If
                 End If
 
-                ' The last point gets no CRLF, so a following trace's "<RENDALOR>" line is
-                ' appended directly after it.
+                ' The last point gets no CRLF here. One is added below when another trace follows.
                 If (Dummy(k).dataPoints - 1) = idx Then
                     ' Numbering is 1-based. Str adds a leading space for positive numbers and Trim
                     ' removes it, so index 0 is written as "P_1=".
@@ -207,7 +204,7 @@ Partial Module File_IO
             Next idx
 
             If (k <> L_Count - 1) Then
-                tempstr = tempstr
+                tempstr = tempstr & Chr(13) & Chr(10)
             End If
         Next k
         Return tempstr

@@ -57,10 +57,10 @@ Partial Module File_IO
         ' DAT readers further down.
         If UCase(Microsoft.VisualBasic.Right$(Filename, 4)) = ".GSM" Then
             GSM_Filetype = FreeFile()
-            FileOpen(1, Filename, OpenMode.Binary)
+            FileOpen(GSM_Filetype, Filename, OpenMode.Binary)
             ' The string is sized to the file length so the single FileGet reads the entire file
             ' into Title.
-            Title = Space(LOF(1))
+            Title = Space(LOF(GSM_Filetype))
             FileGet(GSM_Filetype, Title)
             FileClose(GSM_Filetype)
             Dim k As Integer
@@ -108,11 +108,12 @@ Partial Module File_IO
             Dim mstr As String = (Date_Time.Trim & " " & Time.Trim).ToUpper
             Dim curDate As DateTime
             ' A leading 0 or 1 is taken as a numeric month (MM); anything else is parsed as a
-            ' month name (MMM). ParseExact throws on any other layout, which ends at L1.
+            ' month name (MMM), with a 24-hour time, in the invariant culture. ParseExact throws on
+            ' any other layout, which ends at L1.
             If System.Text.RegularExpressions.Regex.IsMatch(mstr, "^[0-1]") Then
-                curDate = DateTime.ParseExact(mstr, "MM/dd/yyyy hh:mm:ss", CultureInfo.CurrentCulture.DateTimeFormat)
+                curDate = DateTime.ParseExact(mstr, "MM/dd/yyyy HH:mm:ss", CultureInfo.InvariantCulture)
             Else
-                curDate = DateTime.ParseExact(mstr, "MMM/dd/yyyy hh:mm:ss", CultureInfo.CurrentCulture.DateTimeFormat)
+                curDate = DateTime.ParseExact(mstr, "MMM/dd/yyyy HH:mm:ss", CultureInfo.InvariantCulture)
             End If
             Out_str_gsm += "<ANRITSU>" & vbNewLine
             ' SN, APP_VER and CHECKSUM are always written as fixed zero values.
@@ -165,8 +166,10 @@ Partial Module File_IO
                     d1 = Microsoft.VisualBasic.Left(C, Index - 1)
                     C = Mid(C, Index + 1, Len(C))
                     Index1 = InStr(C, ",")
+                    ' With no second comma the rest is the frame, and the slot is empty.
+                    If Index1 = 0 Then Index1 = Len(C) + 1
                     d2 = Microsoft.VisualBasic.Left(C, Index1 - 1)
-                    d3 = Right(C, Len(C) - Index1)
+                    d3 = Mid(C, Index1 + 1)
                     LNum = CSng(Val(d1))
                     SNum = CSng(Val(d2))
                     RNum = CSng(Val(d3))
@@ -253,6 +256,6 @@ L1:
         v6 = d(6)
         Exit Sub
 L0:
-        v1 = v2 = v3 = v4 = v5 = v6 = 0
+        v1 = 0 : v2 = 0 : v3 = 0 : v4 = 0 : v5 = 0 : v6 = 0
     End Sub
 End Module

@@ -73,6 +73,8 @@ Partial Friend Module File_IO
 		On Error GoTo err_Handler
 		FileNumber = FreeFile()
 		
+		' A failed open is reported here rather than in err_Handler.
+		On Error Resume Next
 		FileOpen(FileNumber, Filename, OpenMode.Input)
 		
 		If Err.Number <> 0 Then
@@ -80,6 +82,7 @@ Partial Friend Module File_IO
 			Read_DAT_File = TRACEFMT_INIT
 			Exit Function
 		End If
+		On Error GoTo err_Handler
 		
 		' trap for old style dat files
 		tmp = LineInput(FileNumber)
@@ -421,6 +424,8 @@ Partial Friend Module File_IO
 		'tmp contains header line for data set.
 		
 		tmp = Trim(tmp)
+		' Sized here too for a file without the GRAPH header, which skips the ReDim above.
+		ReDim ValueString(20)
 		BreakLineIntoFields(tmp, delim, ValueString, ReadCount)
 		
 		'ReadCount should be 3 for simple data or 5 for simple with complete gain
@@ -471,6 +476,8 @@ Partial Friend Module File_IO
 		Loop 
 		
 		FileClose(FileNumber)
+		' A file without the GRAPH header gives no point count, so it is the number of rows read.
+		If tempNumPts = 0 Then tempNumPts = i + 1
 		' The points are the traces' frequency (x), magnitude (y) and phase (z).
 		Pub_freq_array = xTrace
 		Pub_Mag_array = yTrace
@@ -587,10 +594,10 @@ Partial Friend Module File_IO
 		Pub_SiteMaster_Header(0).marker6Value = marker6Value
 		Pub_SiteMaster_Header(0).marker1DeltaStatus = marker12DeltaStatus
 		Pub_SiteMaster_Header(0).marker2DeltaStatus = marker12DeltaStatus
-		Pub_SiteMaster_Header(0).marker3DeltaStatus = marker12DeltaStatus
-		Pub_SiteMaster_Header(0).marker4DeltaStatus = marker12DeltaStatus
-		Pub_SiteMaster_Header(0).marker5DeltaStatus = marker12DeltaStatus
-		Pub_SiteMaster_Header(0).marker6DeltaStatus = marker12DeltaStatus
+		Pub_SiteMaster_Header(0).marker3DeltaStatus = marker34DeltaStatus
+		Pub_SiteMaster_Header(0).marker4DeltaStatus = marker34DeltaStatus
+		Pub_SiteMaster_Header(0).marker5DeltaStatus = marker56DeltaStatus
+		Pub_SiteMaster_Header(0).marker6DeltaStatus = marker56DeltaStatus
 		Pub_SiteMaster_Header(0).dtfType = dtfType
 		Pub_SiteMaster_Header(0).dielectricConstant = dielectricConstant
 		Pub_SiteMaster_Header(0).insertionLoss = insertionLoss
@@ -712,9 +719,10 @@ Partial Friend Module File_IO
 		Read_DAT_File = 1
 		Exit Function
 		
-' Any run-time error from the open onward ends here with a return value of 0.
+' Any run-time error after the open ends here with a return value of 0, and the file is closed.
 err_Handler: 
 		ReadErr = 4
+		FileClose(FileNumber)
 		Read_DAT_File = 0
 		
 	End Function

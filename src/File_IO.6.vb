@@ -27,13 +27,14 @@ Partial Module File_IO
             ' Added notice to user
             MsgBox("Can't open file: " & Filename)
             Read_New_DAT_File = HDR_DAT_READ_ERR
+            FileClose(in_filenum)
             Exit Function
         End If
 
-        ReDim temp_array(LOF(in_filenum))
+        ReDim temp_array(LOF(in_filenum) - 1)
 
         For Counter = 0 To LOF(in_filenum) - 1
-            FileGet(1, temp_array(Counter), -1)
+            FileGet(in_filenum, temp_array(Counter), -1)
         Next Counter
 
         temp_array = encrypt_string2(temp_array)

@@ -566,7 +566,9 @@ Partial Module File_IO
 
                 SInput(DAT_string, Pub_SiteMaster_Header(indx).dtfType, Pub_SiteMaster_Header(indx).dielectricConstant, Pub_SiteMaster_Header(indx).insertionLoss, Pub_SiteMaster_Header(indx).dtfWindow)
 
-                SInput(DAT_string, Pub_SiteMaster_Header(indx).WaveguideCutoffFreq, Pub_SiteMaster_Header(indx).WaveguideInsertLoss, DecodeSpecialChar(Pub_SiteMaster_Header(indx).Cablename), DecodeSpecialChar(Pub_SiteMaster_Header(indx).WGname))
+                SInput(DAT_string, Pub_SiteMaster_Header(indx).WaveguideCutoffFreq, Pub_SiteMaster_Header(indx).WaveguideInsertLoss, Pub_SiteMaster_Header(indx).Cablename, Pub_SiteMaster_Header(indx).WGname)
+                Pub_SiteMaster_Header(indx).Cablename = DecodeSpecialChar(Pub_SiteMaster_Header(indx).Cablename)
+                Pub_SiteMaster_Header(indx).WGname = DecodeSpecialChar(Pub_SiteMaster_Header(indx).WGname)
 
                 ' restore bias tee parameters in header
                 SInput(DAT_string, tempshort3, Pub_SiteMaster_Header(indx).BiasTeeVoltage, Pub_SiteMaster_Header(indx).BiasTeeCurrent)
@@ -631,7 +633,9 @@ Partial Module File_IO
 
                 End If
 
-                If (Pub_SiteMaster_Header(indx).SiteMasterModel = "MS2711A   " And Trim(Pub_SiteMaster_Header(indx).FirmwareVersion) >= 1.41 Or (Pub_SiteMaster_Header(indx).sm_model = 11 Or Pub_SiteMaster_Header(indx).sm_model = 12 Or Pub_SiteMaster_Header(indx).sm_model = 19 Or Pub_SiteMaster_Header(indx).sm_model = 23) And (Pub_SiteMaster_Header(indx).Measurement_Mode = 9 Or Pub_SiteMaster_Header(indx).Measurement_Mode = 10 Or Pub_SiteMaster_Header(indx).Measurement_Mode = 11)) Then
+                ' The MS2711A model and firmware are tested as for the ACPR block above, so for that
+                ' model the footer field is read when the block was.
+                If (RTrim(Pub_SiteMaster_Header(indx).SiteMasterModel) = "MS2711A" And Val(Pub_SiteMaster_Header(indx).FirmwareVersion.Trim.Substring(1)) >= 1.41 And temp_bandwidth_changed <> 1 Or (Pub_SiteMaster_Header(indx).sm_model = 11 Or Pub_SiteMaster_Header(indx).sm_model = 12 Or Pub_SiteMaster_Header(indx).sm_model = 19 Or Pub_SiteMaster_Header(indx).sm_model = 23) And (Pub_SiteMaster_Header(indx).Measurement_Mode = 9 Or Pub_SiteMaster_Header(indx).Measurement_Mode = 10 Or Pub_SiteMaster_Header(indx).Measurement_Mode = 11)) Then
                     SInput(DAT_string, Pub_SiteMaster_Header(indx).Footer_ACPRStatus)
                 End If
 
@@ -825,6 +829,8 @@ Partial Module File_IO
                             Pub_SiteMaster_Header(indx).MeasurementUnit = ""
 
                         Case 10
+                            ' dBm unless the amplitude units name another unit.
+                            Pub_SiteMaster_Header(indx).MeasurementUnit = "dBm"
                             Select Case Pub_SiteMaster_Header(indx).SA_Amplitude_Units
 
                                 Case 0
@@ -845,9 +851,10 @@ Partial Module File_IO
                             End Select
                             Pub_SiteMaster_Header(indx).XAxisLabel = "Frequency (" & Freqindexstring & ")"
                             Pub_SiteMaster_Header(indx).XAxisUnit = freqtempstring
-                            Pub_SiteMaster_Header(indx).MeasurementUnit = "dBm"
 
                         Case 11
+                            ' dBm unless the amplitude units name another unit.
+                            Pub_SiteMaster_Header(indx).MeasurementUnit = "dBm"
                             Select Case Pub_SiteMaster_Header(indx).SA_Amplitude_Units
 
                                 Case 0
@@ -868,7 +875,6 @@ Partial Module File_IO
                             End Select
                             Pub_SiteMaster_Header(indx).XAxisLabel = "Frequency (" & Freqindexstring & ")"
                             Pub_SiteMaster_Header(indx).XAxisUnit = freqtempstring
-                            Pub_SiteMaster_Header(indx).MeasurementUnit = "dBm"
 
                         Case 7
                             Pub_SiteMaster_Header(indx).YAxisLabel = "dB"

@@ -144,10 +144,15 @@ ErrHandler: ' Get here when an error occurs.
         If (lf_pointer_int = 1) Or (lf_pointer_int = 0) Then ' Either way the last line in the file was reached.
             i_nested = Len(the_string) - (c + 1)
             If i_nested < 0 Then i_nested = 0
-            temp = Mid(the_string, c + d, i_nested)
+            ' A reset call starts at the buffer's first character, as below.
+            If reset_pointer Then
+                temp = Mid(the_string, c)
+            Else
+                temp = Mid(the_string, c + d, i_nested)
+            End If
         Else
             i_nested = lf_pointer_int - c ' i_nested:  length of the next line from "lf_pointer_int_nested"
-            If i_nested > 1 Then
+            If i_nested > 1 Or reset_pointer Then
                 If reset_pointer Then
                     temp = Mid(the_string, c, i_nested) ' Get the new line from the file buffer.
                 Else

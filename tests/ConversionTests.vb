@@ -21,6 +21,10 @@ Public Class ConversionTests
         Assert.Contains("P_1=-60.000000 , 100.000000 MHz", text)
         Assert.Contains("P_3=-62.000000 , 200.000000 MHz", text)
         AssertChecksumSet(text)
+        ' The second trace, taken at 13:20:30, starts on its own line with its own setup.
+        Assert.Contains("P_3=-52.000000 , 200.000000 MHz" & vbCrLf & "<RENDALOR>", text)
+        Assert.Contains("DATE=2026-12-01-xx-01-20-30", text)
+        Assert.Contains("STOP_FREQ=300.000000", text)
     End Sub
 
     <Fact>
@@ -35,6 +39,16 @@ Public Class ConversionTests
         Assert.Contains("P_1=-70.000000 , 100.000000 MHz", text)
         Assert.Contains("P_3=-72.000000 , 200.000000 MHz", text)
         AssertChecksumSet(text)
+        Assert.Equal(0S, Pub_SiteMaster_Header(0).marker2DeltaStatus)
+        Assert.Equal(1S, Pub_SiteMaster_Header(0).marker3DeltaStatus)
+        Assert.Equal(1S, Pub_SiteMaster_Header(0).marker6DeltaStatus)
+
+        ' A file without the GRAPH header is all rows, and their count gives the points.
+        Dim rows As String = IO.Path.Combine(NewFolder(), "rows.dat")
+        File.WriteAllText(rows, "100,-40,0" & vbCrLf & "150,-41,0" & vbCrLf & "200,-42,0" & vbCrLf)
+        Assert.Equal(1S, Read_DAT_File(rows))
+        Assert.Equal(3S, Pub_SiteMaster_Header(0).dataPoints)
+        Assert.Equal(200.0, Pub_SiteMaster_Header(0).StopFrequency)
     End Sub
 
     <Fact>
@@ -46,6 +60,7 @@ Public Class ConversionTests
         Dim text As String = Spa(source)
         Assert.Contains("P_0  PVT(Slot) = 2.000000,  PVT(Frame) =  1.000000,  PVT(Spectrum) =  -.500000", text)
         Assert.Contains("P_400  PVT(Slot) = 802.000000,  PVT(Frame) =  401.000000,  PVT(Spectrum) =  -200.500000", text)
+        Assert.Contains("DATE=2026-12-01-xx-01-20-30", text)
         AssertChecksumSet(text)
     End Sub
 
@@ -84,11 +99,14 @@ Public Class ConversionTests
     Public Sub ParseDatStringVersionBranches()
         Init_Public_Trace_Header()
         Assert.Equal(2S, Parse_DAT_String("""GRAPH 1.50""" & vbCrLf & "1" & vbCrLf))
+        Assert.Equal(2S, Parse_DAT_String("""GRAPH 1.50"""))
         Assert.Equal(12S, Parse_DAT_String("""GRAFT 3.21""" & vbCrLf & "1" & vbCrLf))
         ' A bandwidth above 2 restarts the parse once, and the second pass reads the file through.
         Assert.Equal(1S, Parse_DAT_String(DatText(1, "3")))
         Assert.Equal(3.0, Pub_SiteMaster_Header(0).RBW)
         Assert.Equal(-52.0, Pub_Mag_array(0, 2))
+        Assert.Equal("Cable", Pub_SiteMaster_Header(0).Cablename)
+        Assert.Equal("WG", Pub_SiteMaster_Header(0).WGname)
     End Sub
 
     <Fact>
