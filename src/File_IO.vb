@@ -214,7 +214,7 @@ es:
 
          ff = FreeFile()
          FileOpen(ff, Filename, OpenMode.Binary)
-         buf = Space(LOF(1))
+         buf = Space(LOF(ff))
          FileGet(ff, buf)
          FileClose()
 
@@ -301,7 +301,7 @@ es:
 
       ff = FreeFile()
       FileOpen(ff, InFilename, OpenMode.Binary)
-      buf = Space(LOF(1))
+      buf = Space(LOF(ff))
       FileGet(ff, buf)
       FileClose()
 
@@ -363,6 +363,8 @@ es:
       k = InStr(DefaultFile, Chr(0))
       If k <> 0 Then
          MultiTraceON = 1
+         ' The files are all in the folder of PathVar.
+         Filename2 = strpath
          ptr1 = Len(DefaultFile) - k
          Filename = Right(DefaultFile, ptr1)
          i = 0

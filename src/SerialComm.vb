@@ -192,8 +192,8 @@ ErrorHandler: 'if error occurs just exit - error string already initialized
         On Error GoTo errorhandler
         Out_str = ""
         ' The mask -16777216 is &HFF000000, and the others pick out one byte each. So 305419896
-        ' gives characters 18, 52, 86, 120.
-        u = (In_val And -16777216) \ 16777216
+        ' gives characters 18, 52, 86, 120. And 255 keeps the top byte of a negative value in 0-255.
+        u = (In_val And -16777216) \ 16777216 And 255
 
         Out_str = Out_str & Chr(u)
 
@@ -217,8 +217,8 @@ ErrorHandler:
 
         On Error GoTo ErrorHandler
 
-        Dim hiByte, midByte, midloByte, loByte As Single
-        Dim differnct, number, unsigntosign As Single
+        Dim hiByte, midByte, midloByte, loByte As Double
+        Dim differnct, number, unsigntosign As Double
 
         hiByte = Asc(Mid(theBytes, 1, 1))
         midloByte = Asc(Mid(theBytes, 2, 1))
@@ -227,14 +227,15 @@ ErrorHandler:
         loByte = Asc(Mid(theBytes, 4, 1))
 
         If (hiByte And 128) > 0 Then
-            differnct = 4294967295.0#
+            differnct = 4294967296.0#
         Else
             differnct = 0
         End If
         ' The second character carries weight 65536 and the third 256, so the order is most
         ' significant first.
         number = loByte + (256 * midByte) + (65536 * midloByte) + (16777216 * hiByte)
-        ' Single holds whole numbers exactly only up to 16777216, so larger readings are rounded.
+        ' The sum is exact in Double. The Single result holds whole numbers exactly only up to
+        ' 16777216, so larger readings are rounded.
         ConvertFourSignedBytesToNumber = number - differnct
         Exit Function
 
@@ -371,7 +372,7 @@ ErrorHandler:
 
     Public Function String_To_Long(ByRef In_str As String) As Integer
         'In_str is a 4 bytes string
-        'String_To_Long returns an unsigned long integer
+        'String_To_Long returns the long integer with these bytes, the first the highest
 
         On Error GoTo errorhandler
         Dim Byte_1 As Integer
@@ -385,7 +386,9 @@ ErrorHandler:
         Byte_2 = Asc(Mid(In_str, 2, 1))
         Byte_3 = Asc(Mid(In_str, 3, 1))
         Byte_4 = Asc(Mid(In_str, 4, 1))
-        String_To_Long = Byte_1 * 16777216 + Byte_2 * 65536 + Byte_3 * 256 + Byte_4
+        ' The shift puts the first byte in the sign bit without overflow, so 255 gives a negative
+        ' value as Long_To_String writes it.
+        String_To_Long = (Byte_1 << 24) Or (Byte_2 * 65536 + Byte_3 * 256 + Byte_4)
 
         Exit Function
 

@@ -38,11 +38,9 @@ Module SiteCapture
         Dim CountVar As Integer
         OutString = ""
         OutString = OutString & "Software Tools (.dat file) to Master Tools (.spa file) Upgrade file LOG" & vbCrLf & vbCrLf
-        ' ToOADate writes the date as a whole OLE Automation day number, not as a formatted date.
-        OutString = OutString & "Created Date:" & Str(Today.ToOADate) & vbCrLf & vbCrLf
-        ' TimeOfDay carries no date part, so ToOADate yields only the fraction of a day. Str drops
-        ' the leading zero and puts a space before positive numbers, so noon is written as " .5".
-        OutString = OutString & "Created Time:" & Str(TimeOfDay.ToOADate) & vbCrLf & vbCrLf & vbCrLf & vbCrLf
+        ' The date and time are written in the machine's short date and long time formats.
+        OutString = OutString & "Created Date:" & FormatDateTime(Today, DateFormat.ShortDate) & vbCrLf & vbCrLf
+        OutString = OutString & "Created Time:" & FormatDateTime(TimeOfDay, DateFormat.LongTime) & vbCrLf & vbCrLf & vbCrLf & vbCrLf
         OutString = OutString & "Files Upgraded to .spa format" & vbCrLf & vbCrLf
         ' Whatever ConvertedList holds on the form's default instance when this runs is what gets
         ' logged.

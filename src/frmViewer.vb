@@ -38,9 +38,9 @@ Public Class frmViewer
 
     Public Property FileTitle() As String
         Get
-            ' Returns the text after the last hyphen, so a title set to "a-b.dat" reads back as
-            ' "b.dat". With no hyphen the whole caption is returned.
-            FileTitle = Trim((VB.Mid((Me.Text), InStrRev((Me.Text), "-", -1) + 1)))
+            ' Returns the text after the first hyphen, the one that the setter writes, so a title
+            ' set to "a-b.dat" reads back as "a-b.dat". With no hyphen the whole caption is returned.
+            FileTitle = Trim((VB.Mid((Me.Text), InStr((Me.Text), "-") + 1)))
         End Get
         Set(ByVal NewValue As String)
             Me.Text = "File View - " + NewValue
@@ -79,8 +79,8 @@ Public Class frmViewer
         ' A SPAN entry overrides Stop_Freq for the axis. Stop_Freq is used only through the
         ' default span.
         TotalSpan = ExtractValue(FileContents, "SPAN", TotalStopFreq - TotalStartFreq)
-        ' With the defaults, 500 / 400 gives 1.25 MHz between points.
-        StepSize = TotalSpan / (PointCount - 1)
+        ' With the defaults, 500 / 400 gives 1.25 MHz between points. A single point sits at the start.
+        StepSize = TotalSpan / Math.Max(PointCount - 1, 1)
 
         'Fill graph arrays
         For Index = 0 To PointCount - 1

@@ -316,6 +316,8 @@ Module modPlots
         Next
         Left = bBox.Width + 2 'finally the right edge line
         Target.DrawLine(MyPen, Left, bBox.Top + RowHeight, Left, Top)
+        MyBrush.Dispose()
+        MyPen.Dispose()
 
     End Sub
 
@@ -652,10 +654,9 @@ Module modPlots
             Case Else
                 DBmValue = InputValue
         End Select
-        If Watts <> 0 Then
+        ' No voltage or power is minus infinity dBm. Other unit codes pass the value through.
+        If Watts <> 0 Or InputUnits = PowerUnits.V Or InputUnits = PowerUnits.W Then
             DBmValue = 10 * Math.Log10(Watts)
-        Else
-            DBmValue = 1
         End If
         Convert2Units = ConvertUnits(DBmValue, OutputUnits)
     End Function
