@@ -203,7 +203,7 @@ ErrHandler:
                     xxy = 6, offset_value5, _
                     xxy = 7, offset_value6)
 
-            If i > Power_Monitor Then
+            If i > 65 Then
                 temp_string = Mid(safe_string, i, 1)
                 temp_char = Asc(Mid(safe_string, i, 1))
             End If

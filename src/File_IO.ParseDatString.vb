@@ -413,7 +413,7 @@ Partial Module File_IO
                 ' firmware 1.41 or later on the first pass. Setting temp_bandwidth_changed to 1
                 ' drops only the MS2711A case. Substring(1) skips the first character, so "V1.45"
                 ' gives 1.45.
-                If (RTrim(Pub_SiteMaster_Header(indx).SiteMasterModel) = "MS2711A" And Val(Pub_SiteMaster_Header(indx).FirmwareVersion.Trim.Substring(1)) >= 1.41 And temp_bandwidth_changed <> 1 Or (Pub_SiteMaster_Header(indx).sm_model = 11 Or Pub_SiteMaster_Header(indx).sm_model = 12 Or Pub_SiteMaster_Header(indx).sm_model = 19 Or Pub_SiteMaster_Header(indx).sm_model = 23 Or (temp_version >= 3.19 And (Pub_SiteMaster_Header(indx).sm_model = SWR_Dist Or Pub_SiteMaster_Header(indx).sm_model = 22))) And (Pub_SiteMaster_Header(indx).Measurement_Mode = 9 Or Pub_SiteMaster_Header(indx).Measurement_Mode = 10 Or Pub_SiteMaster_Header(indx).Measurement_Mode = 11)) Then
+                If (RTrim(Pub_SiteMaster_Header(indx).SiteMasterModel) = "MS2711A" And Val(Pub_SiteMaster_Header(indx).FirmwareVersion.Trim.Substring(1)) >= 1.41 And temp_bandwidth_changed <> 1 Or (Pub_SiteMaster_Header(indx).sm_model = 11 Or Pub_SiteMaster_Header(indx).sm_model = 12 Or Pub_SiteMaster_Header(indx).sm_model = 19 Or Pub_SiteMaster_Header(indx).sm_model = 23 Or (temp_version >= 3.19 And (Pub_SiteMaster_Header(indx).sm_model = 17 Or Pub_SiteMaster_Header(indx).sm_model = 22))) And (Pub_SiteMaster_Header(indx).Measurement_Mode = 9 Or Pub_SiteMaster_Header(indx).Measurement_Mode = 10 Or Pub_SiteMaster_Header(indx).Measurement_Mode = 11)) Then
                     SInput(DAT_string, Pub_SiteMaster_Header(indx).acprstatus, Pub_SiteMaster_Header(indx).MCPStart, Pub_SiteMaster_Header(indx).MCPStop, Pub_SiteMaster_Header(indx).LACStart, Pub_SiteMaster_Header(indx).LACStop)
                     SInput(DAT_string, Pub_SiteMaster_Header(indx).UACStart, Pub_SiteMaster_Header(indx).UACStop, Pub_SiteMaster_Header(indx).AveValue)
                     SInput(DAT_string, Pub_SiteMaster_Header(indx).MCBvalue, Pub_SiteMaster_Header(indx).ACVWvalue, Pub_SiteMaster_Header(indx).CSPvalue, Pub_SiteMaster_Header(indx).MCPvalue, Pub_SiteMaster_Header(indx).LCPvalue)
@@ -458,7 +458,7 @@ Partial Module File_IO
 
                 ' Read only from 3.09. Fields for each later version follow those of earlier ones,
                 ' so the nested tests run in ascending version order and must stay so.
-                If (Pub_SiteMaster_Header(indx).sm_model = 23 Or Pub_SiteMaster_Header(indx).sm_model = 22 Or Pub_SiteMaster_Header(indx).sm_model = SWR_Dist Or Pub_SiteMaster_Header(indx).sm_model = CL_Dist Or (Pub_SiteMaster_Header(indx).sm_model = 19 And (Trim(Pub_SiteMaster_Header(indx).FirmwareVersion) > "1.58"))) And (temp_version >= 3.09) Then
+                If (Pub_SiteMaster_Header(indx).sm_model = 23 Or Pub_SiteMaster_Header(indx).sm_model = 22 Or Pub_SiteMaster_Header(indx).sm_model = 17 Or Pub_SiteMaster_Header(indx).sm_model = 16 Or (Pub_SiteMaster_Header(indx).sm_model = 19 And (Trim(Pub_SiteMaster_Header(indx).FirmwareVersion) > "1.58"))) And (temp_version >= 3.09) Then
                     SInput(DAT_string, Pub_SiteMaster_Header(indx).MaxHold, Pub_SiteMaster_Header(indx).MinHold, Pub_SiteMaster_Header(indx).TraceMath, Pub_SiteMaster_Header(indx).FreqScaleFactor, Pub_SiteMaster_Header(indx).Impedance)
                     SInput(DAT_string, Pub_SiteMaster_Header(indx).ImpedanceLoss, Pub_SiteMaster_Header(indx).LinearUnit, Pub_SiteMaster_Header(indx).S21CalStatus)
 
@@ -480,7 +480,7 @@ Partial Module File_IO
 
                 ' This block is read for these models at any version, except model 11, which needs
                 ' 3.13. The nested tests add fields in ascending version order.
-                If (Pub_SiteMaster_Header(indx).sm_model = 23 Or Pub_SiteMaster_Header(indx).sm_model = 22 Or Pub_SiteMaster_Header(indx).sm_model = CL_Dist Or Pub_SiteMaster_Header(indx).sm_model = SWR_Dist Or Pub_SiteMaster_Header(indx).sm_model = 19 Or (Pub_SiteMaster_Header(indx).sm_model = 11 And temp_version >= 3.13)) Then
+                If (Pub_SiteMaster_Header(indx).sm_model = 23 Or Pub_SiteMaster_Header(indx).sm_model = 22 Or Pub_SiteMaster_Header(indx).sm_model = 16 Or Pub_SiteMaster_Header(indx).sm_model = 17 Or Pub_SiteMaster_Header(indx).sm_model = 19 Or (Pub_SiteMaster_Header(indx).sm_model = 11 And temp_version >= 3.13)) Then
                     SInput(DAT_string, Pub_SiteMaster_Header(indx).MeasurementUnit, Pub_SiteMaster_Header(indx).LinearUnit, Pub_SiteMaster_Header(indx).ScaleType)
 
                     If (temp_version >= 3.14) Then
@@ -512,9 +512,8 @@ Partial Module File_IO
 
                 End If
 
-                ' From 3.3, mode 59 files carry this extra block for models 23, 22 and SWR_Dist
-                ' only.
-                If (temp_version >= 3.3 And Pub_SiteMaster_Header(indx).Measurement_Mode = 59 And Pub_SiteMaster_Header(indx).sm_model = 23) Or (temp_version >= 3.3 And Pub_SiteMaster_Header(indx).Measurement_Mode = 59 And (Pub_SiteMaster_Header(indx).sm_model = 22 Or Pub_SiteMaster_Header(indx).sm_model = SWR_Dist)) Then
+                ' From 3.3, mode 59 files carry this extra block for models 23, 22 and 17 only.
+                If (temp_version >= 3.3 And Pub_SiteMaster_Header(indx).Measurement_Mode = 59 And Pub_SiteMaster_Header(indx).sm_model = 23) Or (temp_version >= 3.3 And Pub_SiteMaster_Header(indx).Measurement_Mode = 59 And (Pub_SiteMaster_Header(indx).sm_model = 22 Or Pub_SiteMaster_Header(indx).sm_model = 17)) Then
                     SInput(DAT_string, Pub_SiteMaster_Header(indx).MinRSSI, Pub_SiteMaster_Header(indx).MaxRSSI, Pub_SiteMaster_Header(indx).MeasDuration, Pub_SiteMaster_Header(indx).UPorDownLinkSignalStd)
                     SInput(DAT_string, Pub_SiteMaster_Header(indx).SweepPointInterval, Pub_SiteMaster_Header(indx).StartGPSLatitude, Pub_SiteMaster_Header(indx).StartGPSLongitude, Pub_SiteMaster_Header(indx).StartGPSAltitude)
                 End If
@@ -679,7 +678,7 @@ Partial Module File_IO
                         End If
 
                         'portion of version 3.5
-                        If ((temp_version >= 3.5) And (Pub_SiteMaster_Header(indx).sm_model = CL_Dist Or Pub_SiteMaster_Header(indx).sm_model = SWR_Dist Or Pub_SiteMaster_Header(indx).sm_model = 22 Or Pub_SiteMaster_Header(indx).sm_model = 23) And (Trim(Pub_SiteMaster_Header(indx).FirmwareVersion) >= "3.15")) Then
+                        If ((temp_version >= 3.5) And (Pub_SiteMaster_Header(indx).sm_model = 16 Or Pub_SiteMaster_Header(indx).sm_model = 17 Or Pub_SiteMaster_Header(indx).sm_model = 22 Or Pub_SiteMaster_Header(indx).sm_model = 23) And (Trim(Pub_SiteMaster_Header(indx).FirmwareVersion) >= "3.15")) Then
                             SInput(DAT_string, Pub_SiteMaster_Header(indx).RefLevelOffsetCalStatus, Pub_SiteMaster_Header(indx).StartGPSLatitude, Pub_SiteMaster_Header(indx).StartGPSLongitude, Pub_SiteMaster_Header(indx).StartGPSAltitude)
                         End If
 
@@ -693,13 +692,13 @@ Partial Module File_IO
                         End If
 
                         'Portion of version 3.9
-                        If (temp_version >= 3.9 And (Pub_SiteMaster_Header(indx).sm_model = CL_Dist Or Pub_SiteMaster_Header(indx).sm_model = SWR_Dist Or Pub_SiteMaster_Header(indx).sm_model = 23 Or Pub_SiteMaster_Header(indx).sm_model = 24 Or Pub_SiteMaster_Header(indx).sm_model = 25 Or Pub_SiteMaster_Header(indx).sm_model = 26) And Pub_SiteMaster_Header(indx).FirmwareVersion >= "4.2") Then
+                        If (temp_version >= 3.9 And (Pub_SiteMaster_Header(indx).sm_model = 16 Or Pub_SiteMaster_Header(indx).sm_model = 17 Or Pub_SiteMaster_Header(indx).sm_model = 23 Or Pub_SiteMaster_Header(indx).sm_model = 24 Or Pub_SiteMaster_Header(indx).sm_model = 25 Or Pub_SiteMaster_Header(indx).sm_model = 26) And Pub_SiteMaster_Header(indx).FirmwareVersion >= "4.2") Then
                             SInput(DAT_string, Pub_SiteMaster_Header(indx).FreqFactor)
                         End If
 
                         ' temp_version >= "4.1" converts the string to Double, so it is a numeric
                         ' test. FirmwareVersion >= "4.2" is a text comparison.
-                        If ((Pub_SiteMaster_Header(indx).sm_model = CL_Dist Or Pub_SiteMaster_Header(indx).sm_model = SWR_Dist Or Pub_SiteMaster_Header(indx).sm_model = 23 Or Pub_SiteMaster_Header(indx).sm_model = 24 Or Pub_SiteMaster_Header(indx).sm_model = 25 Or Pub_SiteMaster_Header(indx).sm_model = 26) And (Pub_SiteMaster_Header(indx).FirmwareVersion >= "4.2")) And (temp_version >= "4.1") Then
+                        If ((Pub_SiteMaster_Header(indx).sm_model = 16 Or Pub_SiteMaster_Header(indx).sm_model = 17 Or Pub_SiteMaster_Header(indx).sm_model = 23 Or Pub_SiteMaster_Header(indx).sm_model = 24 Or Pub_SiteMaster_Header(indx).sm_model = 25 Or Pub_SiteMaster_Header(indx).sm_model = 26) And (Pub_SiteMaster_Header(indx).FirmwareVersion >= "4.2")) And (temp_version >= "4.1") Then
                             SInput(DAT_string, Pub_SiteMaster_Header(indx).MarkerType)
                         End If
 

@@ -65,8 +65,7 @@ Partial Module File_IO
 
     Public Function FromSignalStandard(ByVal SigStd As String) As Integer
 
-        ' Codes run 1 to 88 in order, and the named constants fill slots 16, 17, 48, 57, 64, 65
-        ' and 87.
+        ' Codes run 1 to 88 in order.
         Select Case SigStd
 
             Case "AMPS/EIA 553" : Return 1
@@ -89,8 +88,8 @@ Partial Module File_IO
             Case "CDMA Japan(B)" : Return 14
             Case "CDMA Japan(C)" : Return 15
 
-            Case "CDMA Korea PCS" : Return CL_Dist
-            Case "CDMA US Cellular" : Return SWR_Dist
+            Case "CDMA Korea PCS" : Return 16
+            Case "CDMA US Cellular" : Return 17
             Case "CDMA US Cellular(A)" : Return 18
             Case "CDMA US Cellular(B)" : Return 19
             Case "CDMA US PCS" : Return 20
@@ -132,7 +131,7 @@ Partial Module File_IO
             Case "ETACS(B)" : Return 46
 
             Case "GSM 1800" : Return 47
-            Case "GSM 1900" : Return Spec_Anal
+            Case "GSM 1900" : Return 48
             Case "GSM 900" : Return 49
             Case "GSM 900(A)" : Return 50
             Case "GSM 900(B)" : Return 51
@@ -144,7 +143,7 @@ Partial Module File_IO
 
             Case "MATS-E" : Return 56
 
-            Case "N-AMPS/IS-88L" : Return CS_Mode
+            Case "N-AMPS/IS-88L" : Return 57
             Case "N-AMPS/IS-88L(A)" : Return 58
             Case "N-AMPS/IS-88L(B)" : Return 59
             Case "N-AMPS/IS-88M" : Return 60
@@ -152,8 +151,8 @@ Partial Module File_IO
             Case "N-AMPS/IS-88M(B)" : Return 62
             Case "N-AMPS/IS-88U" : Return 63
 
-            Case "NADC IS136 Cellular" : Return Power_Meter
-            Case "NADC IS136 PCS" : Return Power_Monitor
+            Case "NADC IS136 Cellular" : Return 64
+            Case "NADC IS136 PCS" : Return 65
 
             Case "NMT-411-25kHz" : Return 66
             Case "NMT-450-20kHz" : Return 67
@@ -182,7 +181,7 @@ Partial Module File_IO
 
             Case "802.11b" : Return 85
             Case "802.11 FH" : Return 86
-            Case "802.11 DS" : Return Spectro_Mode
+            Case "802.11 DS" : Return 87
             Case "802.11g" : Return 88
 
             Case Else

@@ -23,7 +23,7 @@ Partial Module File_IO
     Public Const SWR_Freq As Integer = 1
     Public Const CL_Freq As Integer = 2
     Public Const Transmission As Integer = 7
-    Public Const CL_Dist As Integer = 16
+    Public Const RL_Dist As Integer = 16
     Public Const SWR_Dist As Integer = 17
     Public Const Spec_Anal As Integer = 48
     Public Const Power_Monitor As Integer = 65
@@ -47,7 +47,7 @@ Partial Module File_IO
             Case "Cable Loss Frequency"
                 FromModeName = CL_Freq
             Case "RL Distance"
-                FromModeName = CL_Dist
+                FromModeName = RL_Dist
             Case "SWR Distance"
                 FromModeName = SWR_Dist
             Case "Spectrum Analyzer Mode"
