@@ -136,7 +136,7 @@ ErrHandler:
 
     End Sub
 
-    Private Function DecodeSpecialChar(ByRef InputString_Renamed As String) As String
+    Private Function DecodeSpecialChar(ByRef InputText As String) As String
         ' Replaces special characters with what they should be
 
         On Error GoTo ErrHandler
@@ -144,7 +144,7 @@ ErrHandler:
         Dim i As Short
         Dim CurrChar As String
 
-        DecodeSpecialChar = InputString_Renamed
+        DecodeSpecialChar = InputText
 
         For i = 1 To Len(DecodeSpecialChar)
             CurrChar = Mid(DecodeSpecialChar, i, 1)
@@ -160,7 +160,7 @@ ErrHandler:
         Exit Function
 
 ErrHandler:
-        DecodeSpecialChar = InputString_Renamed
+        DecodeSpecialChar = InputText
         Exit Function
     End Function
 
@@ -179,7 +179,7 @@ ErrHandler:
         Dim offset_value6 As Byte = &HA5
 
         Dim start_value As Integer = 15
-        Dim xxy As Short
+        Dim key_index As Short
 
         ' Get length of in_string
         str_len = Len(in_string)
@@ -193,15 +193,15 @@ ErrHandler:
 
         ' Program checks an in_value
 
-        xxy = 1
+        key_index = 1
         For i = start_value To str_len
-            offset_value = Switch(xxy = 1, offset_value0, _
-                    xxy = 2, offset_value1, _
-                    xxy = 3, offset_value2, _
-                    xxy = 4, offset_value3, _
-                    xxy = 5, offset_value4, _
-                    xxy = 6, offset_value5, _
-                    xxy = 7, offset_value6)
+            offset_value = Switch(key_index = 1, offset_value0, _
+                    key_index = 2, offset_value1, _
+                    key_index = 3, offset_value2, _
+                    key_index = 4, offset_value3, _
+                    key_index = 5, offset_value4, _
+                    key_index = 6, offset_value5, _
+                    key_index = 7, offset_value6)
 
             If i > 65 Then
                 temp_string = Mid(safe_string, i, 1)
@@ -215,8 +215,8 @@ ErrHandler:
 
             Mid(safe_string, i, 1) = Chr(temp_char)
 
-            xxy += 1
-            If xxy > 7 Then xxy = 1
+            key_index += 1
+            If key_index > 7 Then key_index = 1
         Next i
 
         encrypt_string = safe_string
@@ -237,7 +237,7 @@ ErrHandler:
         Dim offset_value6 As Byte = &HA5
 
         Dim start_value As Integer = 14
-        Dim xxy As Short
+        Dim key_index As Short
 
         ' Get length of in_string
         str_len = in_string.Length
@@ -251,15 +251,15 @@ ErrHandler:
 
         ' Program checks an in_value
 
-        xxy = 1
+        key_index = 1
         For i = start_value To str_len - 1
-            offset_value = Switch(xxy = 1, offset_value0, _
-                    xxy = 2, offset_value1, _
-                    xxy = 3, offset_value2, _
-                    xxy = 4, offset_value3, _
-                    xxy = 5, offset_value4, _
-                    xxy = 6, offset_value5, _
-                    xxy = 7, offset_value6)
+            offset_value = Switch(key_index = 1, offset_value0, _
+                    key_index = 2, offset_value1, _
+                    key_index = 3, offset_value2, _
+                    key_index = 4, offset_value3, _
+                    key_index = 5, offset_value4, _
+                    key_index = 6, offset_value5, _
+                    key_index = 7, offset_value6)
 
             temp_char = Val(safe_string(i))
 
@@ -268,9 +268,9 @@ ErrHandler:
 
             safe_string(i) = temp_char
 
-            xxy += 1
+            key_index += 1
 
-            If xxy > 7 Then xxy = 1
+            If key_index > 7 Then key_index = 1
 
         Next i
 

@@ -60,7 +60,7 @@ Partial Friend Module File_IO
 		Dim FileTraceType As Short
 		
 		Dim tmp As String
-		Dim Freq_ConvHzBased, Freq_RBWHz, Freq_SpanHz, Freq_StopHz, Freq_StartHz, Freq_CenterHz As Single
+		Dim Field1, Field2, Field3, Field4, Field5, Field6 As Single
 		Const HEADER_POINTER As Short = 0
 		
 		Dim XAxisUnit As String
@@ -112,53 +112,51 @@ Partial Friend Module File_IO
 			
 			'get marker status
 			tmp = LineInput(FileNumber)
-			' The Freq_* variables here only carry the six numbers parsed from the line. They are
-			' reused as scratch for statuses, points and flags and hold no frequencies in this
-			' section.
-			ParseLineInto4Fields(tmp, Freq_ConvHzBased, Freq_RBWHz, Freq_SpanHz, Freq_StopHz, Freq_StartHz, Freq_CenterHz)
-			marker1Status = CShort(Int(Freq_ConvHzBased))
-			marker2Status = CShort(Int(Freq_RBWHz))
-			marker3Status = CShort(Int(Freq_SpanHz))
-			marker4Status = CShort(Int(Freq_StopHz))
-			marker5Status = CShort(Int(Freq_StartHz))
-			marker6Status = CShort(Int(Freq_CenterHz))
+			' Field1 to Field6 carry the six numbers parsed from each such line.
+			ParseLineInto6Fields(tmp, Field1, Field2, Field3, Field4, Field5, Field6)
+			marker1Status = CShort(Int(Field1))
+			marker2Status = CShort(Int(Field2))
+			marker3Status = CShort(Int(Field3))
+			marker4Status = CShort(Int(Field4))
+			marker5Status = CShort(Int(Field5))
+			marker6Status = CShort(Int(Field6))
 			
 			'get marker numbers
 			tmp = LineInput(FileNumber)
-			ParseLineInto4Fields(tmp, Freq_ConvHzBased, Freq_RBWHz, Freq_SpanHz, Freq_StopHz, Freq_StartHz, Freq_CenterHz)
+			ParseLineInto6Fields(tmp, Field1, Field2, Field3, Field4, Field5, Field6)
 			' Markers 3 to 6 read as 0 are raised to 1, so they end up at point 0 rather than -1
 			' after the subtraction further down.
-			If Freq_SpanHz = 0 Then
-				Freq_SpanHz = 1
+			If Field3 = 0 Then
+				Field3 = 1
 			End If
-			If Freq_StopHz = 0 Then
-				Freq_StopHz = 1
+			If Field4 = 0 Then
+				Field4 = 1
 			End If
-			If Freq_StartHz = 0 Then
-				Freq_StartHz = 1
+			If Field5 = 0 Then
+				Field5 = 1
 			End If
-			If Freq_CenterHz = 0 Then
-				Freq_CenterHz = 1
+			If Field6 = 0 Then
+				Field6 = 1
 			End If
-			marker1ArrayPoint = CShort(Int(Freq_ConvHzBased))
-			marker2ArrayPoint = CShort(Int(Freq_RBWHz))
-			marker3ArrayPoint = CShort(Int(Freq_SpanHz))
-			marker4ArrayPoint = CShort(Int(Freq_StopHz))
-			marker5ArrayPoint = CShort(Int(Freq_StartHz))
-			marker6ArrayPoint = CShort(Int(Freq_CenterHz))
+			marker1ArrayPoint = CShort(Int(Field1))
+			marker2ArrayPoint = CShort(Int(Field2))
+			marker3ArrayPoint = CShort(Int(Field3))
+			marker4ArrayPoint = CShort(Int(Field4))
+			marker5ArrayPoint = CShort(Int(Field5))
+			marker6ArrayPoint = CShort(Int(Field6))
 			
 			'get marker frequencies
 			tmp = LineInput(FileNumber)
-			ParseLineInto4Fields(tmp, marker1Frequency, marker2Frequency, marker3Frequency, marker4Frequency, marker5Frequency, marker6Frequency)
+			ParseLineInto6Fields(tmp, marker1Frequency, marker2Frequency, marker3Frequency, marker4Frequency, marker5Frequency, marker6Frequency)
 			
 			'get marker values
 			tmp = LineInput(FileNumber)
-			ParseLineInto4Fields(tmp, marker1Value, marker2Value, marker3Value, marker4Value, marker5Value, marker6Value)
+			ParseLineInto6Fields(tmp, marker1Value, marker2Value, marker3Value, marker4Value, marker5Value, marker6Value)
 			
 			tmp = LineInput(FileNumber)
-			ParseFileLine(tmp, Freq_ConvHzBased, Freq_RBWHz)
-			measType = CShort(Int(Freq_ConvHzBased))
-			measOption = CShort(Int(Freq_RBWHz))
+			ParseFileLine(tmp, Field1, Field2)
+			measType = CShort(Int(Field1))
+			measOption = CShort(Int(Field2))
 			Input(FileNumber, FrequencyUnit)
 			Input(FileNumber, MeasurementUnit)
 			Input(FileNumber, dtf_type)
@@ -254,13 +252,13 @@ Partial Friend Module File_IO
 			End If
 			
 			tmp = LineInput(FileNumber)
-			ParseLineInto4Fields(tmp, Freq_ConvHzBased, Freq_RBWHz, Freq_SpanHz, Freq_StopHz, Freq_StartHz, Freq_CenterHz)
-			marker12DeltaStatus = CShort(Int(Freq_ConvHzBased))
-			marker34DeltaStatus = CShort(Int(Freq_RBWHz))
-			marker56DeltaStatus = CShort(Int(Freq_SpanHz))
-			limitDisplayStatus = CShort(Int(Freq_StopHz))
-			thresholdDisplayStatus = CShort(Int(Freq_StartHz))
-			thresholdValue = CShort(Int(Freq_CenterHz))
+			ParseLineInto6Fields(tmp, Field1, Field2, Field3, Field4, Field5, Field6)
+			marker12DeltaStatus = CShort(Int(Field1))
+			marker34DeltaStatus = CShort(Int(Field2))
+			marker56DeltaStatus = CShort(Int(Field3))
+			limitDisplayStatus = CShort(Int(Field4))
+			thresholdDisplayStatus = CShort(Int(Field5))
+			thresholdValue = CShort(Int(Field6))
 			
 			tmp = LineInput(FileNumber)
 			

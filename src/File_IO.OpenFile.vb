@@ -6,10 +6,10 @@ Imports System.Globalization
 
 Partial Module File_IO
 
-    Private d As Short
+    Private crlf_length As Short
 
     Sub OpenFile(ByRef Filename As String, ByRef FileTitle As String, ByRef SavePath As Boolean)
-        Dim Installed_Kit As Short
+        Dim ReadResult As Short
         Dim Title As String
         Dim Item As Integer
         Dim Date_Time As String
@@ -18,7 +18,7 @@ Partial Module File_IO
         Dim SerialNumber As String
         Dim Lower_CutOff_Freq As Single
         Dim version As String
-        Dim filenum As Short, Path As String
+        Dim TitleLength As Short, Path As String
         Dim Data_Points As Integer
         Dim TraceNumber As String
         Dim GSM_Filetype As Short
@@ -45,7 +45,7 @@ Partial Module File_IO
         Dim Pvt_slot() As Single = New Single(400) {}
         Dim Pvt_frame() As Single = New Single(400) {}
         Dim pvt_spec() As Single = New Single(400) {}
-        ' Each point's text. Without this, C would be File_IO's own c, SInput's Integer line pointer.
+        ' Each point's text. Without this, C would be SiteConstants' public string C.
         Dim C As String
         ' Any runtime error sends control to L1, including a CInt or CSng conversion of a header
         ' value that is not numeric, so one bad field abandons the whole file.
@@ -193,13 +193,13 @@ Partial Module File_IO
             Next Item
 
         Else
-            Installed_Kit = Read_New_DAT_File(Filename)
+            ReadResult = Read_New_DAT_File(Filename)
             ' A return of 2 from the newer reader hands the file to the older reader. Only a final
             ' result of 1 counts as success, and any other value ends at L1.
-            If Installed_Kit = 2 Then
-                Installed_Kit = Read_DAT_File(Filename)
+            If ReadResult = 2 Then
+                ReadResult = Read_DAT_File(Filename)
             End If
-            If Installed_Kit = 1 Then
+            If ReadResult = 1 Then
                 System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
             Else
                 GoTo L1
@@ -207,8 +207,8 @@ Partial Module File_IO
         End If
         If SavePath Then
             ' Get length of path + file name but not file title and branch rest to file title
-            Filenum = Len(FileTitle)
-            Path = Microsoft.VisualBasic.Left(Filename, Len(Filename) - Filenum)
+            TitleLength = Len(FileTitle)
+            Path = Microsoft.VisualBasic.Left(Filename, Len(Filename) - TitleLength)
             ' The folder is stored under the executing assembly's name, so renaming the assembly
             ' loses the remembered folder.
             SaveSetting(Reflection.Assembly.GetExecutingAssembly.GetName.Name, "Settings", "Last_Open_File_Dir$", Path)
@@ -227,7 +227,7 @@ L1:
     ''' Splits temp on commas into up to six values. Because temp is ByRef, the caller's string is
     ''' consumed, and anything past the sixth field stays in it.
     ''' </summary>
-    Private Sub ParseLineInto4Fields(ByRef temp As String, ByRef v1 As Single, ByRef v2 As Single, _
+    Private Sub ParseLineInto6Fields(ByRef temp As String, ByRef v1 As Single, ByRef v2 As Single, _
                                         ByRef v3 As Single, ByRef v4 As Single, ByRef v5 As Single, _
                                         ByRef v6 As Single)
         Dim i, j As Short

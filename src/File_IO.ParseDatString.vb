@@ -24,12 +24,12 @@ Partial Module File_IO
         Dim distunitstring As String
         Dim temp_int As Short
         Dim temp_int2 As Short
-        Dim tempshort1 As Short
-        Dim tempshort2 As Short
+        Dim marker6Flag As Short
+        Dim marker5Flag As Short
         Dim tempshort3 As Short
-        Dim tempshort4 As Short
+        Dim marker4Flag As Short
         Dim tempshort5 As Short
-        Dim tempshort6 As Short
+        Dim marker3Flag As Short
 
         Dim temp_version As Double
         Dim temp_bandwidth_changed As Double
@@ -265,14 +265,13 @@ Partial Module File_IO
 
                 If temp_version >= 2.5 Then
 
-                    ' Files from 2.5 hold six marker flags, earlier files four. The variables map
-                    ' to markers 1 to 6 in the order tempshort3, 5, 6, 4, 2, 1, and the status
-                    ' assignments below rely on that order.
-                    SInput(DAT_string, tempshort3, tempshort5, tempshort6, tempshort4, tempshort2, tempshort1)
+                    ' Files from 2.5 hold six marker flags, earlier files four. Markers 1 and 2 are
+                    ' read into tempshort3 and tempshort5.
+                    SInput(DAT_string, tempshort3, tempshort5, marker3Flag, marker4Flag, marker5Flag, marker6Flag)
 
                 Else
 
-                    SInput(DAT_string, tempshort3, tempshort5, tempshort6, tempshort4)
+                    SInput(DAT_string, tempshort3, tempshort5, marker3Flag, marker4Flag)
 
                 End If
 
@@ -300,7 +299,7 @@ Partial Module File_IO
 
                     End If
 
-                    If tempshort6 = 1 Then
+                    If marker3Flag = 1 Then
 
                         Pub_SiteMaster_Header(indx).marker3Status = True
 
@@ -310,7 +309,7 @@ Partial Module File_IO
 
                     End If
 
-                    If tempshort4 = 1 Then
+                    If marker4Flag = 1 Then
 
                         Pub_SiteMaster_Header(indx).marker4Status = True
 
@@ -320,7 +319,7 @@ Partial Module File_IO
 
                     End If
 
-                    If tempshort2 = 1 Then
+                    If marker5Flag = 1 Then
 
                         Pub_SiteMaster_Header(indx).marker5Status = True
 
@@ -330,7 +329,7 @@ Partial Module File_IO
 
                     End If
 
-                    If tempshort1 = 1 Then
+                    If marker6Flag = 1 Then
 
                         Pub_SiteMaster_Header(indx).marker6Status = True
 
@@ -361,7 +360,7 @@ Partial Module File_IO
 
                     End If
 
-                    If tempshort6 = 1 Then
+                    If marker3Flag = 1 Then
 
                         Pub_SiteMaster_Header(indx).marker3Status = True
                     Else
@@ -370,7 +369,7 @@ Partial Module File_IO
 
                     End If
 
-                    If tempshort4 = 1 Then
+                    If marker4Flag = 1 Then
 
                         Pub_SiteMaster_Header(indx).marker4Status = True
                     Else

@@ -8,7 +8,7 @@ Partial Module File_IO
 	''' Position of the CrLf that ended the last line SInput read. It is module state kept between
 	''' calls, so only one buffer can be walked at a time.
 	''' </summary>
-	Private c As Integer
+	Private line_end_pointer As Integer
 
 	''' <summary>
 	''' The last dot wins, so "a.b.dxf" becomes "a.b". With no dot, or a dot only in the first
@@ -119,51 +119,52 @@ ErrHandler: ' Get here when an error occurs.
         ' This is a function for parsing comma-delimited files.  Pass the file string buffer to "the_string" with
         ' references to one to six variables to extract data into.  When reading the next line in the file for
         ' subsequent calls to "SInput", do not pass the next line to the_string.  Instead, pass the whole file
-        ' to the_string.  The pointer to the end of the previously read line is kept in C.
+        ' to the_string.  The pointer to the end of the previously read line is kept in
+        ' line_end_pointer.
 
         Dim lf_pointer_int As Integer, i_int As Short, param_count As Short
         Dim temp As String
         Dim start_pointer As Short, end_pointer As Short, length_pointer As Short, stop_pointer As Short
         Dim comma_string As String
         Dim temp_string_array(6) As String, param_array(6) As Object
-        Dim i_nested As Integer
+        Dim line_length As Integer
 
         If reset_pointer Then
-            c = 1
-            d = VB.Len(VB.vbCrLf)
+            line_end_pointer = 1
+            crlf_length = VB.Len(VB.vbCrLf)
         End If
         comma_string = ","
 
-        ' Searching from c + 1 skips the CrLf that ended the previous line. For "1,2" CrLf "3,4"
-        ' CrLf, the reset call reads "1,2" and leaves c at 4. The next call reads from 6 for 5 - 2
-        ' characters, giving "3,4".
-        lf_pointer_int = InStr(c + 1, the_string, VB.vbCrLf) ' Find the line feed after the initial line feed in the buffer.
+        ' Searching from line_end_pointer + 1 skips the CrLf that ended the previous line. For "1,2"
+        ' CrLf "3,4" CrLf, the reset call reads "1,2" and leaves line_end_pointer at 4. The next call
+        ' reads from 6 for 5 - 2 characters, giving "3,4".
+        lf_pointer_int = InStr(line_end_pointer + 1, the_string, VB.vbCrLf) ' Find the line feed after the initial line feed in the buffer.
 
         ' With no further CrLf, the rest of the buffer after the last line break is the final
         ' line.
         If (lf_pointer_int = 1) Or (lf_pointer_int = 0) Then ' Either way the last line in the file was reached.
-            i_nested = Len(the_string) - (c + 1)
-            If i_nested < 0 Then i_nested = 0
+            line_length = Len(the_string) - (line_end_pointer + 1)
+            If line_length < 0 Then line_length = 0
             ' A reset call starts at the buffer's first character, as below.
             If reset_pointer Then
-                temp = Mid(the_string, c)
+                temp = Mid(the_string, line_end_pointer)
             Else
-                temp = Mid(the_string, c + d, i_nested)
+                temp = Mid(the_string, line_end_pointer + crlf_length, line_length)
             End If
         Else
-            i_nested = lf_pointer_int - c ' i_nested:  length of the next line from "lf_pointer_int_nested"
-            If i_nested > 1 Or reset_pointer Then
+            line_length = lf_pointer_int - line_end_pointer ' the length of the next line
+            If line_length > 1 Or reset_pointer Then
                 If reset_pointer Then
-                    temp = Mid(the_string, c, i_nested) ' Get the new line from the file buffer.
+                    temp = Mid(the_string, line_end_pointer, line_length) ' Get the new line from the file buffer.
                 Else
-                    temp = Mid(the_string, c + d, i_nested - d)
+                    temp = Mid(the_string, line_end_pointer + crlf_length, line_length - crlf_length)
                 End If
             Else
                 temp = ""
             End If
         End If
 
-        c = lf_pointer_int
+        line_end_pointer = lf_pointer_int
 
         param_count = 6 ' Note:  Why more than 6 parameters is not allowed.
 

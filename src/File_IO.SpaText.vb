@@ -6,7 +6,7 @@ Imports System.Globalization
 Partial Module File_IO
     ' The trace headers and points that prepare_plotdata_string reads. frmConversion's
     ' Copy_Trace_Header_From_Public and Copy_Trace_Data_From_Public fill them from the Pub_ arrays.
-    Friend Dummy(9) As Object
+    Friend traceHeader(9) As Object
     ' Sized for 10 traces of 550 points (indexes 0-9 and 0-549). Any index past that raises an
     ' error and the result becomes "Error".
     Friend traceFreq(9, 549) As Object
@@ -35,7 +35,7 @@ Partial Module File_IO
 
         ' The first trace's count sets the loop for all traces. Members are late bound on Object,
         ' which Option Strict Off allows.
-        L_Count = Dummy(0).numTraces
+        L_Count = traceHeader(0).numTraces
         For idx = 0 To L_Count - 1
             Call frmConversion.DefInstance.Copy_Trace_Data_From_Public(idx, idx)
             Call frmConversion.DefInstance.Copy_Trace_Header_From_Public(idx, idx)
@@ -46,14 +46,14 @@ Partial Module File_IO
         tempstr = ""
 
         ' Mode and domain come from the first trace only and apply to every trace.
-        j = Dummy(0).Measurement_Mode
-        i = Dummy(0).domain
+        j = traceHeader(0).Measurement_Mode
+        i = traceHeader(0).domain
 
         ' Domain 0 labels the axis as frequency. Any other value labels it as distance.
         If (i = 0) Then
-            strYAxisUnit = "Frequency(" & Dummy(0).XAxisUnit & ")"
+            strYAxisUnit = "Frequency(" & traceHeader(0).XAxisUnit & ")"
         Else
-            strYAxisUnit = "Distance(" & Dummy(0).XAxisUnit & ")"
+            strYAxisUnit = "Distance(" & traceHeader(0).XAxisUnit & ")"
         End If
 
         'Amplitude
@@ -71,7 +71,7 @@ Partial Module File_IO
             Case 9
                 ' CShort raises an error on non-numeric text, which turns the result into "Error".
                 ' Unit codes outside 0-3 fall back to dBm.
-                Select Case CShort(Dummy(0).SA_Amplitude_Units)
+                Select Case CShort(traceHeader(0).SA_Amplitude_Units)
                     Case 0
                         strMeasurementUnit = "dBm"
                     Case 1
@@ -96,7 +96,7 @@ Partial Module File_IO
         'Datalines
         For k = 0 To L_Count - 1
             ' Date and time are joined with one space to fit the ParseExact patterns below.
-            TempDateStr = (Dummy(k).dateStamp.Trim() & " " & Dummy(k).timeStamp.Trim()).ToUpper
+            TempDateStr = (traceHeader(k).dateStamp.Trim() & " " & traceHeader(k).timeStamp.Trim()).ToUpper
             ' A leading 0 or 1 is taken as a numeric month. Anything else is parsed as an
             ' abbreviated month name.
             If System.Text.RegularExpressions.Regex.IsMatch(TempDateStr, "^[0-1]") Then
@@ -109,7 +109,7 @@ Partial Module File_IO
 
             ' Identity fields come from trace k. DATE is yyyy-MM-dd, then "-xx-", then a 12-hour
             ' hh-mm-ss time, and CHECKSUM is a fixed value.
-            tempstr = tempstr & "<RENDALOR>" & Chr(13) & Chr(10) & "SN=" & Trim(Dummy(k).SiteMasterSerialNum) & Chr(13) & Chr(10) & "TYPE=DATA" & Chr(13) & Chr(10) & "DESCR=" & Trim(Dummy(k).SubTitle) & Chr(13) & Chr(10) & "DATE=" & Format(capturedate, "yyyy-MM-dd") & "-xx-" & Format(capturedate, "hh-mm-ss") & Chr(13) & Chr(10) & "BASE_VER=" & Trim(Dummy(k).FirmwareVersion) & Chr(13) & Chr(10) & "APP_NAME=SPA" & Chr(13) & Chr(10) & "APP_VER=" & Trim(Dummy(k).FirmwareVersion) & Chr(13) & Chr(10) & "APP_MODE=" & Chr(13) & Chr(10) & "CHECKSUM=0000000000" & Chr(13) & Chr(10) & Chr(13) & Chr(10) & Chr(13) & Chr(10)
+            tempstr = tempstr & "<RENDALOR>" & Chr(13) & Chr(10) & "SN=" & Trim(traceHeader(k).SiteMasterSerialNum) & Chr(13) & Chr(10) & "TYPE=DATA" & Chr(13) & Chr(10) & "DESCR=" & Trim(traceHeader(k).SubTitle) & Chr(13) & Chr(10) & "DATE=" & Format(capturedate, "yyyy-MM-dd") & "-xx-" & Format(capturedate, "hh-mm-ss") & Chr(13) & Chr(10) & "BASE_VER=" & Trim(traceHeader(k).FirmwareVersion) & Chr(13) & Chr(10) & "APP_NAME=SPA" & Chr(13) & Chr(10) & "APP_VER=" & Trim(traceHeader(k).FirmwareVersion) & Chr(13) & Chr(10) & "APP_MODE=" & Chr(13) & Chr(10) & "CHECKSUM=0000000000" & Chr(13) & Chr(10) & Chr(13) & Chr(10) & Chr(13) & Chr(10)
 
             tempstr = tempstr & "# Begin SPA Setup" & Chr(13) & Chr(10) & "<APP_SETUP>" & Chr(13) & Chr(10)
             ' The setup and marker values come from trace k's own header. With start 100 and stop
@@ -181,7 +181,7 @@ Partial Module File_IO
             tempstr = tempstr & "# Begin SPA Data" & Chr(13) & Chr(10) & "<APP_DATA>" & Chr(13) & Chr(10)
             ' Runs dataPoints times for trace k. Zero points write no data lines, and more than
             ' 550 raises an error.
-            For idx = 0 To Dummy(k).dataPoints - 1
+            For idx = 0 To traceHeader(k).dataPoints - 1
                 PhaseValue = tracePhase(k, idx)
                 ' Wraps the phase into -180 to 180 with a single shift, so 270 becomes -90, but
                 ' 600 only becomes 240.
@@ -194,7 +194,7 @@ Partial Module File_IO
                 End If
 
                 ' The last point gets no CRLF here. One is added below when another trace follows.
-                If (Dummy(k).dataPoints - 1) = idx Then
+                If (traceHeader(k).dataPoints - 1) = idx Then
                     ' Numbering is 1-based. Str adds a leading space for positive numbers and Trim
                     ' removes it, so index 0 is written as "P_1=".
                     tempstr = tempstr & "P_" & Trim(Str(idx + 1)) & "=" & Format(traceMag(k, idx), "###.000000") & " , " & Format(traceFreq(k, idx), "###.000000") & " MHz"

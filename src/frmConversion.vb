@@ -117,7 +117,7 @@ Public Class frmConversion
     ''' prepare_plotdata_string reads.
     ''' </summary>
     Public Sub Copy_Trace_Header_From_Public(ByVal FromIndex As Short, ByVal ToIndex As Short)
-        Dummy(ToIndex) = Pub_SiteMaster_Header(FromIndex)
+        traceHeader(ToIndex) = Pub_SiteMaster_Header(FromIndex)
     End Sub
 
     ''' <summary>
