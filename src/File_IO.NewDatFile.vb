@@ -39,7 +39,6 @@ Partial Module File_IO
 
         temp_array = encrypt_string2(temp_array)
 
-        ReDim in_char_array(temp_array.Length)
         in_char_array = System.Text.Encoding.ASCII.GetChars(temp_array)
         temp_string = New String(in_char_array)
 
@@ -166,7 +165,6 @@ ErrHandler:
 
     Public Function encrypt_string(ByRef in_string As String) As String
         Dim temp_char, offset_value As Byte
-        Dim temp_string As String
         Dim i, str_len As Integer
         Dim safe_string As String = in_string
         ' use only values driven from module 7 arithmetic
@@ -202,11 +200,6 @@ ErrHandler:
                     key_index = 5, offset_value4, _
                     key_index = 6, offset_value5, _
                     key_index = 7, offset_value6)
-
-            If i > 65 Then
-                temp_string = Mid(safe_string, i, 1)
-                temp_char = Asc(Mid(safe_string, i, 1))
-            End If
 
             temp_char = Asc(Mid(safe_string, i, 1))
 

@@ -71,9 +71,9 @@ Partial Module File_IO
             Date_Time = Trim(ExtractParameter(Title, "Date", -1, 1, ""))
             Dim Time As String = Trim(ExtractParameter(Title, "Time", -1, 1, ""))
             SerialNumber = Trim(ExtractParameter(Title, "Ref Number", -1, 1, ""))
-            Data_Points = Trim(CStr(CInt(ExtractParameter(Title, "DataPoints", -1, 1, ""))))
+            Data_Points = CInt(ExtractParameter(Title, "DataPoints", -1, 1, ""))
             TraceNumber = Trim(SerialNumber)
-            Scale_Factor = Trim(CStr(CInt(ExtractParameter(Title, "Scale Divisor", -1, 1, ""))))
+            Scale_Factor = CInt(ExtractParameter(Title, "Scale Divisor", -1, 1, ""))
             Reference_Frequency = Trim(CStr(CSng(ExtractParameter(Title, "Center Frequency", -1, 1, ""))))
             Lower_CutOff_Freq = Trim(CStr(CSng(ExtractParameter(Title, "External Reference Frequency", -1, 1, ""))))
             SignalStandard = Trim(ExtractParameter(Title, "Signal Standard", -1, 1, ""))
@@ -93,15 +93,15 @@ Partial Module File_IO
             End If
             Displayunits = Trim(ExtractParameter(Title, "Display Units", -1, 1, ""))
             PowerOffset = Trim(CStr(CSng(ExtractParameter(Title, "Power Offset", -1, 1, ""))))
-            ChNum = Trim(CStr(CInt(ExtractParameter(Title, "Channel", -1, 1, ""))))
-            GPS_Lat = Trim(CStr(CLng(ExtractParameter(Title, "GPS Latitude", -1, 1, ""))))
-            GPS_Long = Trim(CStr(CLng(ExtractParameter(Title, "GPS Longitude", -1, 1, ""))))
-            GPS_Alt = Trim(CStr(CInt(ExtractParameter(Title, "GPS Altitude", -1, 1, ""))))
+            ChNum = CInt(ExtractParameter(Title, "Channel", -1, 1, ""))
+            GPS_Lat = CLng(ExtractParameter(Title, "GPS Latitude", -1, 1, ""))
+            GPS_Long = CLng(ExtractParameter(Title, "GPS Longitude", -1, 1, ""))
+            GPS_Alt = CInt(ExtractParameter(Title, "GPS Altitude", -1, 1, ""))
             MeasuredChPwr = Trim(CStr(CSng(ExtractParameter(Title, "Measured Channel Power", -1, 1, ""))))
             MeasuredBurstPwr = Trim(CStr(CSng(ExtractParameter(Title, "Measured Burst Power", -1, 1, ""))))
             FreqError = Trim(CStr(CSng(ExtractParameter(Title, "Frequency Error", -1, 1, ""))))
             OccupiedBw = Trim(CStr(CSng(ExtractParameter(Title, "Occupied Bandwidth", -1, 1, ""))))
-            MeasTSC = Trim(CStr(CInt(ExtractParameter(Title, "Measured TSC", -1, 1, ""))))
+            MeasTSC = CInt(ExtractParameter(Title, "Measured TSC", -1, 1, ""))
 
             Pub_SiteMaster_Header(0).Measurement_Mode = 111
             Out_str_gsm = ""
@@ -216,8 +216,6 @@ Partial Module File_IO
         System.Windows.Forms.Cursor.Current = Cursors.Default
         Exit Sub
 L1:
-        If Microsoft.VisualBasic.Err.Number = 7 Then
-        End If
         ' A value of 1 in checkistrue is the failure signal, and the cursor is reset on this path
         ' as well.
         checkistrue = 1
@@ -233,7 +231,6 @@ L1:
         Dim i, j As Short
         Dim d(6) As Single
         On Error GoTo L0
-        d(1) = d(2) = d(3) = d(4) = d(5) = d(6) = 0
         For j = 1 To 6
             i = InStr(temp, ",")
             If (i) Then

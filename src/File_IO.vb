@@ -38,8 +38,7 @@ Partial Module File_IO
     '*********************************************************************************************************
 
     Public Function FromModeName(ByVal Mode As String) As Byte
-        Dim strvar As String = Mode
-        Select Case strvar
+        Select Case Mode
             Case "RL Frequency"
                 FromModeName = RL_Freq
             Case "SWR Frequency"
@@ -81,8 +80,7 @@ Partial Module File_IO
     ''' Val("33)") = 33. With no "(", the whole string goes to Val, and text gives 0.
     ''' </summary>
     Private Function GetUnknown(ByVal sString As String) As Integer
-        'UPGRADE_WARNING: Val has a new behavior. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="2EED02CB-5C0E-4DC1-AE94-4FAA3A30F51A"'
-        GetUnknown = Val(VB.Right(sString, VB.Len(sString) - InStr(sString, "(") - 0))
+        GetUnknown = Val(VB.Right(sString, VB.Len(sString) - InStr(sString, "(")))
     End Function
 
    Function encrypt_string_db(ByRef in_string As String) As String

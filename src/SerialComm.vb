@@ -14,7 +14,7 @@ Module SerialComm
     End Function
     Public Function ConvertDoubleToFour(ByRef Value As Double) As String
         'the function returns a four byte string representing the unsigned
-        'Doubleeger in Value.  if Value is greater than the maximum allowed
+        'integer in Value.  if Value is greater than the maximum allowed
         'by four bytes, the function returns 0 in all four bytes.
         'Borland stores the lsb in the lowest memory location, therefore
         'the MSB of 'Value' is converted first, and returned as the lowest
@@ -65,7 +65,7 @@ ErrorHandler: 'if error occurs just exit - error string already initialized
     Public Function ConvertDoubleToFourSigned(ByRef Value As Double) As String
 
         'the function returns a four byte string representing the signed
-        'Doubleeger in Value.  if Value is greater than the maximum allowed
+        'integer in Value.  if Value is greater than the maximum allowed
         'by four bytes, the function returns 0 in all four bytes.
         'Borland stores the lsb in the lowest memory location, therefore
         'the MSB of 'Value' is converted first, and returned as the lowest
@@ -111,7 +111,7 @@ ErrorHandler: 'if error occurs just exit - error string already initialized
     Public Function ConvertDoubleTotwo(ByRef Value As Double) As String
 
         'the function returns a two byte string representing the unsigned
-        'Doubleeger in Value.  if Value is greater than the maximum allowed
+        'integer in Value.  if Value is greater than the maximum allowed
         'by two bytes, the function returns 0 in both two bytes.
         'Borland stores the lsb in the lowest memory location, therefore
         'the MSB of 'Value' is converted first, and returned as the lowest
@@ -121,7 +121,6 @@ ErrorHandler: 'if error occurs just exit - error string already initialized
 
         On Error GoTo errorhandler
 
-        strTemp = "Test String"
         strTemp = (Chr(0)) & (Chr(0))
         ConvertDoubleTotwo = strTemp
         If Value < 65536.0# Then
@@ -160,7 +159,6 @@ ErrorHandler: 'if error occurs just exit - error string already initialized
 
         On Error GoTo errorhandler
 
-        strTemp = "Test String"
         strTemp = Chr(0) & Chr(0)
         ConvertDoubleTotwoSegmentline = strTemp
         If Value < 65536.0# Then
@@ -249,7 +247,7 @@ ErrorHandler:
     End Function
 
     Public Function ConvertFourUnsignedBytesToNumber(ByRef theBytes As String) As Double
-        'function to convert first four bytes of a string to an unsigned Doubleeger
+        'function to convert first four bytes of a string to an unsigned integer
 
         Dim hiByte, midByte, midloByte, loByte, number As Double
 
@@ -271,7 +269,7 @@ ErrorHandler:
     End Function
 
     Public Function ConvertFourUnsignedBytesToNumber_Reversed(ByRef theBytes As String) As Double
-        'function to convert first four bytes of a string to an unsigned Doubleeger
+        'function to convert first four bytes of a string to an unsigned integer
 
         Dim hiByte, midByte, midloByte, loByte, number As Double
 
@@ -311,7 +309,7 @@ ErrorHandler:
     End Function
 
     Public Function ConvertTwoSignedBytesToNumber(ByRef theBytes As String) As Single
-        'function to convert first two bytes of a string into a signed Doubleeger
+        'function to convert first two bytes of a string into a signed integer
         'this function is used for setpoint
 
         Dim hiByte As Single
@@ -345,7 +343,7 @@ ErrorHandler:
 
 
     Public Function ConvertTwoUnsignedBytesToNumber(ByRef theBytes As String) As Single
-        'function to convert first two bytes of a string to unsigned Doubleeger
+        'function to convert first two bytes of a string to unsigned integer
         Dim hiByte As Single
         Dim loByte As Single
         Dim UnsignedData As Single

@@ -33,9 +33,6 @@ Module SiteCapture
         Dim MyPath As Object
         Dim OutFileNum As Short
         Dim OutString As String
-        Dim LogText As Object
-        Dim SystemDateTime As String
-        Dim CountVar As Integer
         OutString = ""
         OutString = OutString & "Software Tools (.dat file) to Master Tools (.spa file) Upgrade file LOG" & vbCrLf & vbCrLf
         ' The date and time are written in the machine's short date and long time formats.
@@ -46,10 +43,6 @@ Module SiteCapture
         ' logged.
         OutString = OutString & frmConversion.DefInstance.ConvertedList & vbCrLf
         OutString = OutString & vbCrLf & vbCrLf & vbCrLf
-
-        LogText = OutString
-
-        SystemDateTime = Format(Today, "mmm-dd-yy") & " " & Format(TimeOfDay, "hh-mm-ss")
 
         If Not FolderExists((PathVar)) Then
             ' PathVar is joined to the file name below with no separator in between. It must end
@@ -63,14 +56,7 @@ Module SiteCapture
         ' so each run adds an entry rather than replacing the log.
         FileOpen(OutFileNum, (PathVar & MyPath), OpenMode.Append)
 
-        ' After this block strVarpath always equals the full log path. The empty Then branch only
-        ' skips an assignment that would not change it.
-        If ((strVarpath = (PathVar & MyPath))) Then
-
-        Else
-            strVarpath = (PathVar & MyPath)
-        End If
-
+        strVarpath = PathVar & MyPath
 
         ' PrintLine adds one more line break after the blank lines already at the end of
         ' OutString.
@@ -82,7 +68,6 @@ Module SiteCapture
     ''' SerialComm.Delay(100) call take effect.
     ''' </summary>
     Public Function ConvertFile()
-        Dim mouse_pointer As Object
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         SerialComm.Delay(100)
         ' Len returns 0 for an empty or Nothing string, which the condition treats as False. Any
@@ -95,8 +80,6 @@ Module SiteCapture
             File_IO.FileOpenProc()
             limitvar = 1
             dbVAR = 1
-        Else
-
         End If
 
     End Function
@@ -726,11 +709,9 @@ Module SiteCapture
         Dim nModelCode As String
         nModelCode = Trim(Str(ConvertTwoUnsignedBytesToNumber(ModelCode)))
         DecodeModelNumber = nModelCode
-' The success path also falls through to this label. Exit Function ends both paths, so the Resume
-' below never runs.
+' The success path also falls through to this label.
 ErrHandler:
         Exit Function
-        Resume
     End Function
     ''' <summary>
     ''' The header through Freq_Marker_4_Loc (83) is the same in every branch and mode. Models 7,
