@@ -520,10 +520,10 @@ Partial Friend Module File_IO
 		Pub_SiteMaster_Header(0).scaleMax = scaleMax
 		Pub_SiteMaster_Header(0).limitValue = limitValue
 		If limitStatus = 0 Then
-			Pub_SiteMaster_Header(0).limitStatus = 0 'Off
+			Pub_SiteMaster_Header(0).limitStatus = LIMIT_OFF
 		Else
 			' Any nonzero limit status in the file becomes 3 in the header.
-			Pub_SiteMaster_Header(0).limitStatus = 3 'on
+			Pub_SiteMaster_Header(0).limitStatus = LIMIT_SINGLE_ON
 			limitvar = 2
 		End If
 		
@@ -721,7 +721,7 @@ Partial Friend Module File_IO
 err_Handler: 
 		ReadErr = 4
 		FileClose(FileNumber)
-		Read_DAT_File = 0
+		Read_DAT_File = TRACEFMT_INIT
 		
 	End Function
 End Module

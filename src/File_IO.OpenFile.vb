@@ -196,10 +196,10 @@ Partial Module File_IO
             ReadResult = Read_New_DAT_File(Filename)
             ' A return of 2 from the newer reader hands the file to the older reader. Only a final
             ' result of 1 counts as success, and any other value ends at L1.
-            If ReadResult = 2 Then
+            If ReadResult = HDR_DAT_READ_CANCELLED Then
                 ReadResult = Read_DAT_File(Filename)
             End If
-            If ReadResult = 1 Then
+            If ReadResult = HDR_DAT_READ_SUCCESS Then
                 System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
             Else
                 GoTo L1

@@ -88,7 +88,7 @@ Partial Module File_IO
                 ' filled in.
                 If temp_version < 2.0 Then  'For version less than 2.0 storing into Graph
 
-                    Parse_DAT_String = 2
+                    Parse_DAT_String = HDR_DAT_READ_CANCELLED
                     Exit Function
 
                 End If
@@ -249,11 +249,11 @@ Partial Module File_IO
 
                     If tempshort3 = 1 Then
 
-                        Pub_SiteMaster_Header(indx).limitStatus = 3
+                        Pub_SiteMaster_Header(indx).limitStatus = LIMIT_SINGLE_ON
 
                     Else
 
-                        Pub_SiteMaster_Header(indx).limitStatus = 0
+                        Pub_SiteMaster_Header(indx).limitStatus = LIMIT_OFF
 
                     End If
 
@@ -919,7 +919,7 @@ Partial Module File_IO
 
         ' 1 means success. Graphfileversion is updated only on this path, so a failed or
         ' version-rejected file leaves it unchanged.
-        Parse_DAT_String = 1
+        Parse_DAT_String = HDR_DAT_READ_SUCCESS
 
         SiteConstants.Graphfileversion = temp_version
         Exit Function
@@ -928,7 +928,7 @@ Partial Module File_IO
 ErrorHandler:
         ' A missing GRAPH header, or any run-time error outside the Resume Next section, returns
         ' 12. Headers and trace arrays may then be partly filled.
-        Parse_DAT_String = 12
+        Parse_DAT_String = HDR_DAT_READ_ERR
         Exit Function
 
     End Function
