@@ -13,7 +13,6 @@ Partial Friend Module File_IO
 		' Returns 1 after filling Pub_SiteMaster_Header(0), or 0 on any run-time error
 		' (TRACEFMT_INIT is also 0). Header 1 is filled only for two-trace files.
 		Dim i, FileNumber As Short
-		Dim ReadErr As Short
 		Dim LineIn As String
 		Dim ValueString() As String
 		Dim subTitleFields() As String
@@ -719,7 +718,6 @@ Partial Friend Module File_IO
 		
 ' Any run-time error after the open ends here with a return value of 0, and the file is closed.
 err_Handler: 
-		ReadErr = 4
 		FileClose(FileNumber)
 		Read_DAT_File = TRACEFMT_INIT
 		

@@ -396,8 +396,6 @@ Module modPlots
 
     Public Function rVal(ByVal s As String) As Double
         Dim d As Double
-        Dim r As Double
-        Dim e As Exception
 
         d = 0
         Try
@@ -406,12 +404,10 @@ Module modPlots
             If IsNumeric(s) Then
                 d = s
             End If
-        Catch ex As Exception
-            e = ex
+        Catch
             d = 0
         End Try
-        r = d
-        Return r
+        Return d
     End Function
 
     Public Function SetCheckSum(ByVal Filename As String) As Boolean
